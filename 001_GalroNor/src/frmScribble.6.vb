@@ -9,11 +9,6 @@ Partial Public Class frmScribble
 
 #Region "Designer"
 
-    <System.Runtime.InteropServices.DllImport("gdi32.dll")> _
-Public Shared Function GetDeviceCaps(ByVal hdc As IntPtr, ByVal nIndex As Integer) _
-As Integer
-
-    End Function
 
 
 #End Region
