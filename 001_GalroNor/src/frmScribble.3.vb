@@ -39,7 +39,7 @@ Partial Public Class frmScribble
                     Return False
                 End If
             End If
-            fstream = New FileStream(Me.Tag, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+            fstream = New FileStream(Me.Tag, FileMode.Create, FileAccess.ReadWrite)
             Me.Scribble1.Document.Save(fstream)
             Me.Scribble1.Modified = False
             ' Returns True only after the document is written and Modified is cleared.
@@ -67,7 +67,7 @@ Partial Public Class frmScribble
             Else
                 Return False
             End If
-            fstream = New FileStream(Me.Tag, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+            fstream = New FileStream(Me.Tag, FileMode.Create, FileAccess.ReadWrite)
             Me.Text = System.IO.Path.GetFileName(Me.Tag) & " -Galronor"
             Me.Scribble1.Document.Save(fstream)
             Me.Scribble1.Modified = False
@@ -346,7 +346,7 @@ Partial Public Class frmScribble
     Private Sub DoExport(ByVal filename As String, ByVal Filetype As Integer)
         Try
             Dim fstream As FileStream
-            fstream = New FileStream(filename, FileMode.OpenOrCreate, FileAccess.ReadWrite)
+            fstream = New FileStream(filename, FileMode.Create, FileAccess.ReadWrite)
             Try
                 ' The codes here are not those of DoImport: 1 is ISF and 2 is MHTML. ISF and image
                 ' export only the page at PageIndex; the others write the whole document.

@@ -24,8 +24,9 @@ Partial Public Class frmScribble
 
 #Region "Other Events"
     Private Sub frmScribble_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' When doNotLoad is False, Close is requested, but the rest of this handler still runs.
-        If Not doNotLoad Then Me.Close()
+        ' When doNotLoad is False, Close is requested and the rest of this handler, which needs
+        ' the controls, is skipped.
+        If Not doNotLoad Then Me.Close() : Return
         If Command().Length > 0 Then
             Me.Text = Command() + "- GalroNor"
         Else

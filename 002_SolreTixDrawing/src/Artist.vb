@@ -114,7 +114,7 @@ Public Class Artist
                     EParams.Param(0) = New System.Drawing.Imaging.EncoderParameter( _
                         System.Drawing.Imaging.Encoder.SaveFlag, System.Drawing.Imaging.EncoderValue.MultiFrame)
                     'Save the first frame...
-                    CopyWorkspace.Save(Dialog.SelectedFolder & "\" & Me.Project.Name & " (" & Workspaces.Count & ")." & ImageFormat.DefaultExtension, Codec, EParams)
+                    CopyWorkspace.Save(IO.Path.Combine(Dialog.SelectedFolder, Me.Project.Name & " (" & Workspaces.Count & ")." & ImageFormat.DefaultExtension), Codec, EParams)
                     'Set the encoder to add the next frame...
                     EParams.Param(0) = New System.Drawing.Imaging.EncoderParameter( _
                         System.Drawing.Imaging.Encoder.SaveFlag, System.Drawing.Imaging.EncoderValue.FrameDimensionPage)
@@ -126,7 +126,7 @@ Public Class Artist
                 'Check if we are on the first frame, because it was already created
                 If Entry > 0 Then CopyWorkspace = Workspaces(Entry).CreateCopy
                 'Save the file
-                CopyWorkspace.Save(Dialog.SelectedFolder & "\" & Workspaces(Entry).Name & "." & ImageFormat.DefaultExtension, ImageFormat.ImageFormat)
+                CopyWorkspace.Save(IO.Path.Combine(Dialog.SelectedFolder, Workspaces(Entry).Name & "." & ImageFormat.DefaultExtension), ImageFormat.ImageFormat)
             End If
         Next
     End Sub

@@ -240,8 +240,9 @@ Public Class HandwritingArea
 			Case HandwritingModes.Pen, _
 			 HandwritingModes.Eraser
 				' Recognize(Recognizer) returns Nothing when there are no strokes, so this
-				' check keeps TopString from being read on Nothing.
-				If Me.Collector.Ink.Strokes.Count > 0 Then
+				' check keeps TopString from being read on Nothing. With no recognizer the
+				' text is "".
+				If Me.Collector.Ink.Strokes.Count > 0 AndAlso Me.RecognizerAvailable Then
 					Dim Recognizers As New Recognizers
 
 					Dim CurrentRecognizer = Recognizers.GetDefaultRecognizer

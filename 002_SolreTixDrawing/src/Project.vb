@@ -163,7 +163,12 @@ Public NotInheritable Class Project
                 FirstImageBitmap.Save(MS, bmEncoder, params)
             Else
                 params.Param(0) = New EncoderParameter(System.Drawing.Imaging.Encoder.SaveFlag, EncoderValue.FrameDimensionPage)
-                FirstImageBitmap.SaveAdd(Workspaces(x).CreateCopy, params)
+                Try
+                    FirstImageBitmap.SaveAdd(Workspaces(x).CreateCopy, params)
+                Catch ex As NotImplementedException
+                    'Mono's GDI+ cannot add frames: the image keeps the first page only
+                    Exit For
+                End Try
             End If
         Next
         'After we're done saving our pages, splice the data into the first image

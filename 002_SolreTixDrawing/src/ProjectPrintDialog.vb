@@ -67,6 +67,11 @@ Partial Public Class ProjectPrintDialog
         linkSelectWorkspaces.Enabled = radioMultiplePerPage.Checked
     End Sub
 
+    Private Sub comboPrinters_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles comboPrinters.SelectedIndexChanged
+        ' The chosen printer goes into the settings that Print uses.
+        PrinterSettings.PrinterName = CStr(comboPrinters.SelectedItem)
+    End Sub
+
     ''' <summary>
     ''' The designer sets Value during InitializeComponent, before ShowDialog assigns the settings,
     ''' so this event can fire while PrinterSettings is still Nothing.

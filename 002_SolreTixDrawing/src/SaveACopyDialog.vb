@@ -26,7 +26,9 @@ Partial Public Class SaveACopyDialog
             Dim Index As Integer
             For Index = 0 To Me.Workspaces.Thumbnails.Count - 1
                 If Me.Workspaces.Thumbnails(Index).Selected Then
-                    Created.Add(Me.Workspaces.Thumbnails(Index).Workspace)
+                    ' Added as a plain list entry: Workspaces.Add would also add a noteboard to the
+                    ' project's notebook on every read.
+                    CType(Created, ArrayList).Add(Me.Workspaces.Thumbnails(Index).Workspace)
                 End If
             Next Index
             Return Created

@@ -428,7 +428,7 @@ Public NotInheritable Class Workspace
         ' whole search and returns Nothing.
         Try
             For A As Integer = 0 To Me.Layers.Count - 1
-                If Not Me.Layers.Item(A) Is Nothing AndAlso Me.Layers.Item(A)(Test) Then Return Me.Layers.Item(A)
+                If Not Me.Layers.Item(A) Is Nothing AndAlso Me.Layers.Item(A).HitTest(Test) Then Return Me.Layers.Item(A)
             Next
         Catch
         End Try
@@ -492,7 +492,7 @@ Public NotInheritable Class Workspaces
         Return Index
     End Function
 
-    Public Overloads ReadOnly Property Item(ByVal Index As Integer) As Workspace
+    Default Public Overloads ReadOnly Property Item(ByVal Index As Integer) As Workspace
         Get
             ' An out-of-range index returns Nothing instead of throwing.
             Try
@@ -503,7 +503,7 @@ Public NotInheritable Class Workspaces
         End Get
     End Property
 
-    Public Overloads ReadOnly Property Item(ByVal Name As String) As Workspace
+    Default Public Overloads ReadOnly Property Item(ByVal Name As String) As Workspace
         Get
             For A As Integer = 0 To Me.Count - 1
                 ' Case-insensitive, against derived names too; returns Nothing when nothing

@@ -184,23 +184,21 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
             ' Check if this workspace has not already been processed
             j = 0
             ' Runs backwards so removing an entry does not shift the indices still to be visited.
-            ' After Exit For, j is the matching index used below.
+            ' The whole list is visited, so entries of removed workspaces drop out wherever they are.
             For j = Thumbnails.Count - 1 To 0 Step -1
                 If Not DisplayProject.Workspaces.Contains(Thumbnails(j).Workspace) Then
                     Thumbnails.Remove(Thumbnails(j))
                 Else
                     If Thumbnails(j).Workspace Is DisplayProject.Workspaces(i) Then
                         CanCreate = True
-                        Exit For
+                        ' Only the size is updated; the cached bitmap is kept until the cache is updated.
+                        _Thumbnails(j).ThumbnailSize = Me.ThumbnailSize
                     End If
                 End If
             Next
 
             If CanCreate = False Then
                 _Thumbnails.Add(New ThumbnailInformation(DisplayProject.Workspaces(i), ThumbnailSize))
-            Else
-                ' Only the size is updated; the cached bitmap is kept until the cache is updated.
-                _Thumbnails(j).ThumbnailSize = Me.ThumbnailSize
             End If
 
         Next

@@ -347,6 +347,7 @@ Public Class TIFFParser
             Next
 
             'Read next IFD
+            Stream.Position = IFDOffset + 2 + (fields * 12)
             Dim nextIFD As Integer
             ' An IFD that ends exactly at the end of the stream gets a zero next offset written,
             ' so the chain ends there.
