@@ -318,8 +318,8 @@ Public Class HandwritingDropdown
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         MyBase.Dispose(disposing)
         If disposing Then
-            ' A suspended thread cannot be aborted, so it is resumed first.
-            Me.FaderThread.Resume()
+            ' A suspended thread cannot be aborted, so it is resumed first; one still fading is not.
+            If Me.FaderThread.ThreadState = Threading.ThreadState.Suspended Then Me.FaderThread.Resume()
             Me.FaderThread.Abort()
         End If
     End Sub
