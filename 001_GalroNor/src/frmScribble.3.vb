@@ -328,7 +328,7 @@ Partial Public Class frmScribble
                 Me.Scribble1.Document = newDoc
 
                 ' mark that we have a new, untitled file
-                fFilePath = Nothing
+                Me.Tag = Nothing
                 fFileName = Path.GetFileNameWithoutExtension(filename)
 
                 ' Marked modified so that CheckSaved asks before the imported content is replaced.

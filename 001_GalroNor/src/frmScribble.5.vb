@@ -130,6 +130,7 @@ Partial Public Class frmScribble
                         em.Mode = Microsoft.Ink.InkOverlayEraserMode.PointErase
                         em.Size = 200
                         Scribble1.StylusMode = em
+                        selectederaser = key
                         CType(toolbar1.Tools("Pen"), PopupMenuTool).Checked = False
                         CType(toolbar1.Tools("Eraser"), PopupMenuTool).Checked = True
                         CType(toolbar1.Tools("Highlighter"), PopupMenuTool).Checked = False
@@ -142,6 +143,7 @@ Partial Public Class frmScribble
                         em.Mode = Microsoft.Ink.InkOverlayEraserMode.PointErase
                         em.Size = 400
                         Scribble1.StylusMode = em
+                        selectederaser = key
                         CType(toolbar1.Tools("Pen"), PopupMenuTool).Checked = False
                         CType(toolbar1.Tools("Eraser"), PopupMenuTool).Checked = True
                         CType(toolbar1.Tools("Highlighter"), PopupMenuTool).Checked = False
@@ -153,6 +155,7 @@ Partial Public Class frmScribble
                         em.Mode = Microsoft.Ink.InkOverlayEraserMode.PointErase
                         em.Size = 700
                         Scribble1.StylusMode = em
+                        selectederaser = key
 
                         CType(toolbar1.Tools("Pen"), PopupMenuTool).Checked = False
                         CType(toolbar1.Tools("Eraser"), PopupMenuTool).Checked = True
@@ -165,6 +168,7 @@ Partial Public Class frmScribble
                         Dim em As New EraserMode
                         em.Mode = Microsoft.Ink.InkOverlayEraserMode.StrokeErase
                         Scribble1.StylusMode = em
+                        selectederaser = key
                         CType(toolbar1.Tools("Pen"), PopupMenuTool).Checked = False
                         CType(toolbar1.Tools("Eraser"), PopupMenuTool).Checked = True
                         CType(toolbar1.Tools("Highlighter"), PopupMenuTool).Checked = False
