@@ -327,16 +327,6 @@ Public Class ControlsTests
         Return form.Controls.Find(name, True)(0)
     End Function
 
-    Private Shared Function Snap(ByVal c As Control) As Bitmap
-        Dim b As New Bitmap(c.Width, c.Height)
-        c.DrawToBitmap(b, New Rectangle(Point.Empty, c.Size))
-        Return b
-    End Function
-
-    Private Shared Sub Mouse(ByVal c As Control, ByVal name As String, ByVal x As Integer, ByVal y As Integer)
-        GetType(Control).GetMethod("On" & name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
-    End Sub
-
     Private Shared Sub Click(ByVal browser As WorkspaceBrowser, ByVal thumbnail As WorkspaceBrowser.ThumbnailInformation)
         Dim r As Rectangle = thumbnail.SelectionRectangle
         Mouse(browser, "MouseDown", r.X + r.Width \ 2, r.Y + r.Height \ 2)

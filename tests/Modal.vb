@@ -5,7 +5,7 @@ Imports System.Reflection
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Test helper: answers the next window that opens (a dialog or a message box) from a UI timer,
+''' Test helpers that drive the UI. Answer answers the next window that opens (a dialog or a message box) from a UI timer,
 ''' so that a modal call made by the code under test returns and nothing is left waiting.
 ''' </summary>
 Public Module Modal
@@ -31,6 +31,18 @@ Public Module Modal
     Public Function MessageText(ByVal box As Form) As String
         Return CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
     End Function
+
+    ''' <summary>The control as it paints itself.</summary>
+    Public Function Snap(ByVal c As Control) As Bitmap
+        Dim b As New Bitmap(c.Width, c.Height)
+        c.DrawToBitmap(b, New Rectangle(Point.Empty, c.Size))
+        Return b
+    End Function
+
+    ''' <summary>A left-button mouse event (name: MouseDown, MouseMove, MouseUp...) at x, y on the control.</summary>
+    Public Sub Mouse(ByVal c As Control, ByVal name As String, ByVal x As Integer, ByVal y As Integer)
+        GetType(Control).GetMethod("On" & name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+    End Sub
 
     ''' <summary>Clicks the button captioned text anywhere on the form.</summary>
     Public Sub ClickButton(ByVal form As Control, ByVal text As String)

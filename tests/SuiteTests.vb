@@ -141,16 +141,6 @@ Public Class SuiteTests
         Return CType(GetType(HandwritingDropdown).GetField("FaderThread", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dropdown), Thread)
     End Function
 
-    Private Shared Function Snap(ByVal c As Control) As Bitmap
-        Dim b As New Bitmap(c.Width, c.Height)
-        c.DrawToBitmap(b, New Rectangle(Point.Empty, c.Size))
-        Return b
-    End Function
-
-    Private Shared Sub Mouse(ByVal c As Control, ByVal name As String, ByVal x As Integer, ByVal y As Integer)
-        c.GetType().GetMethod("On" & name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
-    End Sub
-
 #End Region
 
 End Class
