@@ -68,8 +68,8 @@ Partial Public Class ProjectPrintDialog
     End Sub
 
     Private Sub comboPrinters_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles comboPrinters.SelectedIndexChanged
-        ' The chosen printer goes into the settings that Print uses.
-        PrinterSettings.PrinterName = CStr(comboPrinters.SelectedItem)
+        ' The chosen printer goes into the settings that Print uses; clearing the list chooses none.
+        If comboPrinters.SelectedIndex >= 0 Then PrinterSettings.PrinterName = CStr(comboPrinters.SelectedItem)
     End Sub
 
     ''' <summary>
