@@ -401,6 +401,55 @@ Public Class ScribbleTests
         End Using
     End Sub
 
+    ''' <summary>A left-button drag on the control, through its own mouse handlers.</summary>
+    Private Shared Sub Drag(ByVal c As Control, ByVal ParamArray points As Point())
+        Mouse(c, "MouseDown", points(0).X, points(0).Y)
+        For Each p As Point In points.Skip(1)
+            Mouse(c, "MouseMove", p.X, p.Y)
+        Next
+        Mouse(c, "MouseUp", points.Last().X, points.Last().Y)
+    End Sub
+
+    <Fact>
+    Public Sub G20_ADragWritesWithThePenOrHighlighter_ErasesWholeStrokesOrCutsThem_AndLassoThenDeleteRemovesTheEnclosed()
+        Using s As New Scribble()
+            s.Editor.Refresh()
+            Dim red As Color = Color.FromArgb(255, 1, 1)
+            s.Click("Color7")
+            s.Click("Medium")
+            s.Editor.Modified = False
+            Drag(s.Editor, New Point(100, 100), New Point(200, 100), New Point(300, 100))
+            Dim written As Global.Microsoft.Ink.Stroke = s.Editor.Document.Pages(0).Ink.Strokes.Items.Single()
+            Assert.Equal(red, written.DrawingAttributes.Color)
+            Assert.Equal(250, written.DrawingAttributes.Width)
+            Assert.True(s.Editor.Modified)
+
+            s.Click("EraseStroke")
+            Drag(s.Editor, New Point(200, 60), New Point(200, 140))
+            Assert.Equal(0, s.Editor.Document.Pages(0).Ink.Strokes.Count)
+            s.Editor.Scribble.Undo()
+            Assert.Equal(250, s.Editor.Document.Pages(0).Ink.Strokes.Items.Single().DrawingAttributes.Width)
+
+            s.Click("Eraser3")
+            Drag(s.Editor, New Point(200, 60), New Point(200, 140))
+            Dim pieces As List(Of Global.Microsoft.Ink.Stroke) = s.Editor.Document.Pages(0).Ink.Strokes.Items
+            Assert.Equal(2, pieces.Count)
+            Assert.All(pieces, Sub(piece) Assert.Equal(red, piece.DrawingAttributes.Color))
+            Dim right As Global.Microsoft.Ink.Stroke = pieces(1)
+
+            s.Click("Lasso")
+            Drag(s.Editor, New Point(80, 80), New Point(205, 80), New Point(205, 120), New Point(80, 120))
+            s.Click("Delete")
+            Assert.Same(right, s.Editor.Document.Pages(0).Ink.Strokes.Items.Single())
+
+            s.Click("HighLiteThick")
+            Drag(s.Editor, New Point(100, 200), New Point(300, 200))
+            Dim marked As Global.Microsoft.Ink.DrawingAttributes = s.Editor.Document.Pages(0).Ink.Strokes.Items.Last().DrawingAttributes
+            Assert.Equal(500, marked.Width)
+            Assert.InRange(marked.Transparency, 1, 254)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub G11_AColourRecoloursThePenInPenModeElseTheHighlighter_AndCustomTakesTheDialogsColour()
         Using s As New Scribble()

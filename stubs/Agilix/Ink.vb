@@ -276,6 +276,10 @@ Namespace Agilix.Ink
 
     ''' <summary>What a press of the pen or mouse on the editor does.</summary>
     Public MustInherit Class StylusMode
+        ''' <summary>How a drag in this mode draws ink; Nothing when it draws none.</summary>
+        Friend Overridable Function StrokeAttributes() As Global.Microsoft.Ink.DrawingAttributes
+            Return Nothing
+        End Function
     End Class
 
     Public Class InkAttributes
@@ -288,18 +292,27 @@ Namespace Agilix.Ink
         ''' <summary>Width and height of the pen tip, in 0.01 mm.</summary>
         Public Property Size As Size = New Size(50, 50)
         Public ReadOnly Property Attributes As New InkAttributes
+
+        Friend Overrides Function StrokeAttributes() As Global.Microsoft.Ink.DrawingAttributes
+            Return New Global.Microsoft.Ink.DrawingAttributes With {.Color = Attributes.Color, .AntiAliased = Attributes.AntiAliased, .Width = Size.Width}
+        End Function
     End Class
 
     Public Class HighlighterMode
         Inherits StylusMode
         Public Property Size As Size = New Size(250, 250)
         Public ReadOnly Property Attributes As New InkAttributes With {.Color = Color.Yellow}
+
+        ''' <summary>Half transparent, so what lies under it stays readable.</summary>
+        Friend Overrides Function StrokeAttributes() As Global.Microsoft.Ink.DrawingAttributes
+            Return New Global.Microsoft.Ink.DrawingAttributes With {.Color = Attributes.Color, .AntiAliased = Attributes.AntiAliased, .Width = Size.Width, .Transparency = 128}
+        End Function
     End Class
 
     Public Class EraserMode
         Inherits StylusMode
         Public Property Mode As Global.Microsoft.Ink.InkOverlayEraserMode = Global.Microsoft.Ink.InkOverlayEraserMode.StrokeErase
-        ''' <summary>Width of the eraser, in 0.01 mm.</summary>
+        ''' <summary>How far from the drag the eraser reaches, in 0.01 mm.</summary>
         Public Property Size As Integer = 200
     End Class
 

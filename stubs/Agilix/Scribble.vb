@@ -338,7 +338,8 @@ Namespace Agilix.Ink.Scribble
     End Class
 
     ''' <summary>The editor control: paints the current page at Zoom, with a tab per page down its
-    ''' right edge, and places a shape where the mouse is pressed in InsertShapeMode.</summary>
+    ''' right edge, and places a shape where the mouse is pressed in InsertShapeMode. A left-button
+    ''' drag writes with the pen or highlighter, erases, or selects with the lasso.</summary>
     Public Class ScribbleContainer
         Inherits ScrollableControl
 
@@ -352,6 +353,11 @@ Namespace Agilix.Ink.Scribble
         Private fZoom As Single = 1
         Private fScaleX As Single = 1
         Private fScaleY As Single = 1
+        Private fStylusMode As StylusMode = New PenMode
+        ' The drag under way, in page units; Nothing when there is none.
+        Private fDrag As List(Of Point)
+        Private fLastPixel As Point
+        Private ReadOnly fSelection As New Global.Microsoft.Ink.Strokes
 
         Public Sub New()
             SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw, True)
@@ -365,7 +371,18 @@ Namespace Agilix.Ink.Scribble
         Public Property ActionButtonColor As Color = SystemColors.Control
         Public Property HighlightElementColor As Color = SystemColors.Highlight
         Public Property TabColor As Color = SystemColors.ControlDark
-        Public Property StylusMode As StylusMode = New MouseMode
+
+        ''' <summary>Choosing a mode drops the lasso's selection.</summary>
+        Public Property StylusMode() As StylusMode
+            Get
+                Return fStylusMode
+            End Get
+            Set(ByVal value As StylusMode)
+                fStylusMode = value
+                fSelection.Items.Clear()
+                Invalidate()
+            End Set
+        End Property
 
         ''' <summary>Set by every change of the document; the caller clears it.</summary>
         Public Property Modified As Boolean
@@ -439,6 +456,15 @@ Namespace Agilix.Ink.Scribble
             End Get
         End Property
 
+        ''' <summary>The strokes the lasso selected that are still on the current page.</summary>
+        Friend ReadOnly Property Selection() As Global.Microsoft.Ink.Strokes
+            Get
+                Dim page As Page = CurrentPage
+                fSelection.Items.RemoveAll(Function(s) page Is Nothing OrElse Not page.Ink.Strokes.Items.Contains(s))
+                Return fSelection
+            End Get
+        End Property
+
         Private Sub DocumentChanged(ByVal sender As Object, ByVal e As EventArgs)
             fEditor.Record()
             Modified = True
@@ -462,6 +488,15 @@ Namespace Agilix.Ink.Scribble
                 g.TranslateTransform(AutoScrollPosition.X + PageMargin, AutoScrollPosition.Y + PageMargin)
                 g.ScaleTransform(fScaleX, fScaleY)
                 Renderer.DrawPage(g, page, page.Size)
+                If Selection.Count > 0 Then
+                    ' A dashed frame a little outside the selected ink.
+                    Dim frame As Rectangle = Selection.GetBoundingBox(Global.Microsoft.Ink.BoundingBoxMode.CurveFit)
+                    Dim reach As Integer = CInt(Selection.Items.Max(Function(s) s.DrawingAttributes.Width) / 2 + 4 / fScaleX)
+                    frame.Inflate(reach, reach)
+                    Using dashes As New Pen(HighlightElementColor, 2 / fScaleX) With {.DashStyle = Drawing2D.DashStyle.Dash}
+                        g.DrawRectangle(dashes, frame)
+                    End Using
+                End If
                 g.Restore(state)
             End If
             If fDocument Is Nothing Then Return
@@ -484,14 +519,56 @@ Namespace Agilix.Ink.Scribble
             Next
             Dim insert As InsertShapeMode = TryCast(StylusMode, InsertShapeMode)
             Dim page As Page = CurrentPage
-            If insert Is Nothing OrElse page Is Nothing Then Return
-            Dim x As Integer = CInt((e.X - AutoScrollPosition.X - PageMargin) / fScaleX)
-            Dim y As Integer = CInt((e.Y - AutoScrollPosition.Y - PageMargin) / fScaleY)
-            insert.Shape.Bounds = New Rectangle(x, y, 2540, 2540)
-            ' The shape is placed once; the next press only points.
-            StylusMode = New MouseMode
-            page.Shapes.Add(insert.Shape)
-            page.Changed()
+            If page Is Nothing Then Return
+            If insert IsNot Nothing Then
+                insert.Shape.Bounds = New Rectangle(PagePoint(e.Location), New Size(2540, 2540))
+                ' The shape is placed once; the next press only points.
+                StylusMode = New MouseMode
+                page.Shapes.Add(insert.Shape)
+                page.Changed()
+            ElseIf e.Button = MouseButtons.Left AndAlso Not TypeOf StylusMode Is MouseMode Then
+                fDrag = New List(Of Point) From {PagePoint(e.Location)}
+                fLastPixel = e.Location
+            End If
+        End Sub
+
+        ''' <summary>A point of the control in page units (0.01 mm).</summary>
+        Private Function PagePoint(ByVal pixel As Point) As Point
+            Return New Point(CInt((pixel.X - AutoScrollPosition.X - PageMargin) / fScaleX), CInt((pixel.Y - AutoScrollPosition.Y - PageMargin) / fScaleY))
+        End Function
+
+        ''' <summary>The drag shows as it goes: as the ink it writes, or dotted for an eraser or lasso.</summary>
+        Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
+            MyBase.OnMouseMove(e)
+            If fDrag Is Nothing Then Return
+            fDrag.Add(PagePoint(e.Location))
+            Dim attributes As Global.Microsoft.Ink.DrawingAttributes = StylusMode.StrokeAttributes()
+            Using g As Graphics = CreateGraphics(), trail As Pen = If(attributes Is Nothing, New Pen(Color.Gray) With {.DashStyle = Drawing2D.DashStyle.Dot}, Global.Microsoft.Ink.Renderer.CreatePen(attributes, fScaleX))
+                g.DrawLine(trail, fLastPixel, e.Location)
+            End Using
+            fLastPixel = e.Location
+        End Sub
+
+        ''' <summary>Ends the drag: adds the stroke, erases, or selects the strokes the loop encloses.</summary>
+        Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
+            MyBase.OnMouseUp(e)
+            Dim page As Page = CurrentPage
+            If fDrag Is Nothing OrElse page Is Nothing Then Return
+            fDrag.Add(PagePoint(e.Location))
+            Dim path As List(Of Point) = fDrag
+            fDrag = Nothing
+            Dim attributes As Global.Microsoft.Ink.DrawingAttributes = StylusMode.StrokeAttributes()
+            Dim eraser As EraserMode = TryCast(StylusMode, EraserMode)
+            If attributes IsNot Nothing Then
+                page.Ink.Strokes.Items.Add(New Global.Microsoft.Ink.Stroke(path, attributes))
+                page.Changed()
+            ElseIf eraser IsNot Nothing Then
+                If page.Ink.Strokes.EraseAlong(path, eraser.Size, eraser.Mode = Global.Microsoft.Ink.InkOverlayEraserMode.PointErase) Then page.Changed()
+            ElseIf TypeOf StylusMode Is LassoMode Then
+                fSelection.Items.Clear()
+                fSelection.Items.AddRange(page.Ink.Strokes.Enclosed(path))
+            End If
+            Invalidate()
         End Sub
     End Class
 
@@ -607,9 +684,17 @@ Namespace Agilix.Ink.Scribble
             If CanPaste() Then CurrentPage.Text &= Clipboard.GetText()
         End Sub
 
-        ''' <summary>Clears the page's shapes and ink.</summary>
+        ''' <summary>Deletes the strokes the lasso selected; with none selected, clears the page's
+        ''' shapes and ink.</summary>
         Public Sub Delete()
             If Not CanDelete() Then Return
+            Dim selected As Global.Microsoft.Ink.Strokes = fContainer.Selection
+            If selected.Count > 0 Then
+                CurrentPage.Ink.Strokes.Items.RemoveAll(AddressOf selected.Items.Contains)
+                selected.Items.Clear()
+                CurrentPage.Changed()
+                Return
+            End If
             CurrentPage.Shapes.Clear()
             CurrentPage.Ink = New Global.Microsoft.Ink.Ink
         End Sub

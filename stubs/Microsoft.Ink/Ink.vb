@@ -44,8 +44,6 @@ Namespace Microsoft.Ink
     ''' <summary>Converts between pixels and ink space at a resolution in dots per inch.</summary>
     Friend Module InkSpace
         Friend Const UnitsPerInch As Integer = 2540
-        ' Width in pixels of every drawn stroke.
-        Friend Const PenWidth As Single = 2
 
         Friend Function ToInk(ByVal Pixel As Point, ByVal DpiX As Single, ByVal DpiY As Single) As Point
             Return New Point(CInt(Pixel.X * UnitsPerInch / DpiX), CInt(Pixel.Y * UnitsPerInch / DpiY))
@@ -67,6 +65,10 @@ Namespace Microsoft.Ink
         Public Property Color As Color = Color.Black
         Public Property AntiAliased As Boolean = True
         Public Property FitToCurve As Boolean
+        ''' <summary>Width of the drawn line, in ink space (53 is 2 pixels at 96 dpi).</summary>
+        Public Property Width As Single = 53
+        ''' <summary>0 draws opaque ink, 255 invisible ink.</summary>
+        Public Property Transparency As Byte
 
         Friend Function Clone() As DrawingAttributes
             Return DirectCast(Me.MemberwiseClone(), DrawingAttributes)
@@ -119,6 +121,57 @@ Namespace Microsoft.Ink
             Items.AddRange(Strokes.Items)
         End Sub
 
+        ''' <summary>Erases along the drag Path (ink space): each stroke passing within Radius of it, or,
+        ''' with Split, only the ink within Radius, so a stroke cut in the middle becomes two.
+        ''' True when any ink was erased.</summary>
+        Friend Function EraseAlong(ByVal Path As List(Of Point), ByVal Radius As Double, ByVal Split As Boolean) As Boolean
+            Dim Eraser As New Stroke(Dense(Path, Radius), Nothing)
+            Dim Touched = Items.FindAll(Function(S) Eraser.Points.Exists(Function(P) S.IsNear(P, Radius)))
+            For Each S In Touched
+                Dim At = Items.IndexOf(S)
+                Items.RemoveAt(At)
+                If Not Split Then Continue For
+                Dim Piece As New List(Of Point)
+                For Each P In Dense(S.Points, Radius / 2)
+                    If Not Eraser.IsNear(P, Radius) Then
+                        Piece.Add(P)
+                    ElseIf Piece.Count > 0 Then
+                        Items.Insert(At, New Stroke(Piece, S.DrawingAttributes.Clone()))
+                        At += 1
+                        Piece = New List(Of Point)
+                    End If
+                Next
+                If Piece.Count > 0 Then Items.Insert(At, New Stroke(Piece, S.DrawingAttributes.Clone()))
+            Next
+            Return Touched.Count > 0
+        End Function
+
+        ''' <summary>The points with more put between them, so that no two that follow are more than
+        ''' Spacing apart.</summary>
+        Private Shared Function Dense(ByVal Points As List(Of Point), ByVal Spacing As Double) As List(Of Point)
+            Dim Result As New List(Of Point)
+            For I = 0 To Points.Count - 1
+                If I > 0 Then
+                    Dim A = Points(I - 1), B = Points(I)
+                    Dim Parts = CInt(Math.Ceiling(Math.Sqrt((B.X - A.X) ^ 2 + (B.Y - A.Y) ^ 2) / Spacing))
+                    For K = 1 To Parts - 1
+                        Result.Add(New Point(CInt(A.X + (B.X - A.X) * K / Parts), CInt(A.Y + (B.Y - A.Y) * K / Parts)))
+                    Next
+                End If
+                Result.Add(Points(I))
+            Next
+            Return Result
+        End Function
+
+        ''' <summary>The strokes lying wholly inside the loop that Lasso draws (ink space).</summary>
+        Friend Function Enclosed(ByVal Lasso As List(Of Point)) As List(Of Stroke)
+            If Lasso.Count < 3 Then Return New List(Of Stroke)
+            Using Area As New Drawing2D.GraphicsPath
+                Area.AddPolygon(Lasso.ToArray())
+                Return Items.FindAll(Function(S) S.Points.TrueForAll(Function(P) Area.IsVisible(P)))
+            End Using
+        End Function
+
         ''' <summary>Moves every stroke by the offset, in ink space.</summary>
         Public Sub Move(ByVal OffsetX As Integer, ByVal OffsetY As Integer)
             For Each S In Items
@@ -151,6 +204,8 @@ Namespace Microsoft.Ink
                     W.Write(S.DrawingAttributes.Color.ToArgb())
                     W.Write(S.DrawingAttributes.AntiAliased)
                     W.Write(S.DrawingAttributes.FitToCurve)
+                    W.Write(S.DrawingAttributes.Width)
+                    W.Write(S.DrawingAttributes.Transparency)
                     W.Write(S.Points.Count)
                     For Each P In S.Points
                         W.Write(P.X)
@@ -169,7 +224,7 @@ Namespace Microsoft.Ink
                 Using R As New BinaryReader(New MemoryStream(Data))
                     If R.ReadInt32() <> Magic Then Throw New EndOfStreamException
                     For S = 1 To R.ReadInt32()
-                        Dim Attributes As New DrawingAttributes With {.Color = Color.FromArgb(R.ReadInt32()), .AntiAliased = R.ReadBoolean(), .FitToCurve = R.ReadBoolean()}
+                        Dim Attributes As New DrawingAttributes With {.Color = Color.FromArgb(R.ReadInt32()), .AntiAliased = R.ReadBoolean(), .FitToCurve = R.ReadBoolean(), .Width = R.ReadSingle(), .Transparency = R.ReadByte()}
                         Dim Points As New List(Of Point)
                         For P = 1 To R.ReadInt32()
                             Points.Add(New Point(R.ReadInt32(), R.ReadInt32()))
@@ -194,7 +249,7 @@ Namespace Microsoft.Ink
                 If Pixels.Count = 1 Then Pixels.Add(Pixels(0))
                 Dim OldSmoothing = G.SmoothingMode
                 If S.DrawingAttributes.AntiAliased Then G.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-                Using Pen As New Pen(S.DrawingAttributes.Color, PenWidth) With {.StartCap = Drawing2D.LineCap.Round, .EndCap = Drawing2D.LineCap.Round, .LineJoin = Drawing2D.LineJoin.Round}
+                Using Pen = CreatePen(S.DrawingAttributes, G.DpiX / UnitsPerInch)
                     If S.DrawingAttributes.FitToCurve AndAlso Pixels.Count > 2 Then
                         G.DrawCurve(Pen, Pixels.ToArray())
                     Else
@@ -204,6 +259,12 @@ Namespace Microsoft.Ink
                 G.SmoothingMode = OldSmoothing
             Next
         End Sub
+
+        ''' <summary>The pen that draws ink of these attributes, Scale pixels to an ink-space unit.</summary>
+        Friend Shared Function CreatePen(ByVal Attributes As DrawingAttributes, ByVal Scale As Single) As Pen
+            Dim Ink = Color.FromArgb(255 - Attributes.Transparency, Attributes.Color)
+            Return New Pen(Ink, Attributes.Width * Scale) With {.StartCap = Drawing2D.LineCap.Round, .EndCap = Drawing2D.LineCap.Round, .LineJoin = Drawing2D.LineJoin.Round}
+        End Function
 
         Public Sub InkSpaceToPixel(ByVal G As Graphics, ByRef Pt As Point)
             Pt = ToPixel(Pt, G.DpiX, G.DpiY)
@@ -298,7 +359,7 @@ Namespace Microsoft.Ink
             Path.Add(ToInk(Control, e.Location))
             If EditingMode = InkOverlayEditingMode.Ink Then
                 ' Wet ink: the new segment shows at once; the finished stroke is painted later.
-                Using G = Control.CreateGraphics(), Pen As New Pen(DefaultDrawingAttributes.Color, PenWidth)
+                Using G = Control.CreateGraphics(), Pen = Global.Microsoft.Ink.Renderer.CreatePen(DefaultDrawingAttributes, G.DpiX / UnitsPerInch)
                     G.DrawLine(Pen, LastPixel, e.Location)
                 End Using
             End If
@@ -314,7 +375,7 @@ Namespace Microsoft.Ink
                     Dim NewStroke As New Stroke(Points, DefaultDrawingAttributes.Clone())
                     _Ink.Strokes.Items.Add(NewStroke)
                     RaiseEvent Stroke(Me, New InkCollectorStrokeEventArgs(NewStroke))
-                ElseIf _Ink.Strokes.Items.RemoveAll(Function(S) Points.Exists(Function(P) S.IsNear(P, EraserRadius))) > 0 Then
+                ElseIf _Ink.Strokes.EraseAlong(Points, EraserRadius, False) Then
                     RaiseEvent StrokesDeleted(Me, EventArgs.Empty)
                 End If
                 Control.Invalidate()
