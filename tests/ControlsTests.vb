@@ -33,6 +33,11 @@ Public Class ControlsTests
             canvas.MagnificationMode = Surface.MagnificationModes.Custom
             canvas.Magnification = 0.5
             Assert.Equal(New Rectangle(240, 30, 320, 240), canvas.Bounds)
+            ' Two per page has no layout of its own: the scale stays, and the tools follow it.
+            Dim tool As New EngineBoxTool(canvas.Project)
+            canvas.Artist.ToolboxItems.Add(tool)
+            canvas.MagnificationMode = Surface.MagnificationModes.TwoPerPage
+            Assert.Equal({0.5F, 0, 0, 0.5F, 0, 0}, tool.Transform.Elements)
 
             Dim plain As New Control()
             Dim other As New Surface()
@@ -89,6 +94,10 @@ Public Class ControlsTests
             browser.CreateThumbnailInfo()
             Assert.Equal(2, t.Count)
             Assert.Same(second, t(0).Workspace)
+            artist.RemoveWorkspace()
+            artist.RemoveWorkspace()
+            browser.CreateThumbnailInfo()
+            Assert.Equal(0, t.Count)
         End Using
     End Sub
 

@@ -185,7 +185,10 @@ Public Class EngineTests
         Assert.Equal(File, A.Project.Filename)
 
         Dim Bytes As Byte() = IO.File.ReadAllBytes(File)
+        ' The box layer's add-on must be loaded first: no other assembly is looked up by name.
+        Assert.Throws(Of SavedProjectDependencyNotFoundException)(Sub() Call New Artist().OpenProject(Bytes))
         Dim B As New Artist(), C As New Artist()
+        B.Addons.Add(GetType(EngineBoxLayer).Assembly) : C.Addons.Add(GetType(EngineBoxLayer).Assembly)
         C.OpenProject(Bytes)
         B.OpenProject(File)
         Assert.Equal(Bytes.Length, New FileInfo(File).Length)
@@ -264,6 +267,10 @@ Public Class EngineTests
             Assert.Equal(Color.Green.ToArgb(), Copy.GetPixel(90, 40).ToArgb())
             Assert.Equal(Color.Red.ToArgb(), Copy.GetPixel(15, 15).ToArgb())
         End Using
+        ' Without its image the page is plain again.
+        W.BackgroundImage = Nothing
+        Assert.Equal(Workspace.BackgroundStyles.SolidColor, W.BackgroundStyle)
+        Assert.Equal(New Size(640, 480), W.Size)
     End Sub
 
     <Fact>
@@ -276,6 +283,8 @@ Public Class EngineTests
         Assert.Equal({1.0F, 0, 0, 1.0F, 0, 0}, W.ScaleToFit(New Size(1280, 960)).Elements)
         Assert.Equal({0.25F, 0, 0, 0.25F, 0, 0}, W.ScaleToWidth(160).Elements)
         Assert.Equal({0.5F, 0, 0, 0.25F, 0, 0}, W.ScaleToSize(New Size(320, 120)).Elements)
+        ' A copy is drawn at 1:1 and leaves the view as it was.
+        W.CreateCopy().Dispose()
         Assert.Equal(New Size(320, 120), W.ScaledSize)
 
         Dim Tool As New EngineBoxTool(A.Project)
@@ -340,26 +349,35 @@ Public Class EngineTests
             Assert.False(Rounded.IsVisible(108, 68))
             Assert.True(Rounded.IsVisible(60, 45))
             Assert.True(Rounded.IsVisible(11, 45))
+            ' The figure is closed, so its outline has the left edge too.
+            Assert.NotEqual(0, Rounded.PathTypes.Last() And &H80)
         End Using
     End Sub
 
     ' TIFF: one IFD at 8 holding one entry (tag 10252), 26 bytes in all
-    Private Shared Function Parse(ByVal Identifier As Short, ByVal Count As Integer, ByVal ValueOffset As Integer, ByVal NextIFD As Integer) As TIFFParser
+    Private Shared Function Parse(ByVal Identifier As Short, ByVal Count As Integer, ByVal ValueOffset As Integer, ByVal NextIFD As Integer, Optional ByVal Type As Short = 7) As TIFFParser
         Dim MS As New MemoryStream
         Dim W As New BinaryWriter(MS)
         W.Write(CShort(&H4949)) : W.Write(Identifier) : W.Write(8)
-        W.Write(CShort(1)) : W.Write(CShort(10252)) : W.Write(CShort(7)) : W.Write(Count) : W.Write(ValueOffset)
+        W.Write(CShort(1)) : W.Write(CShort(10252)) : W.Write(Type) : W.Write(Count) : W.Write(ValueOffset)
         W.Write(NextIFD)
         Return New TIFFParser(New BinaryReader(MS))
     End Function
 
     <Fact>
-    Public Sub TIFF_ParserRejectsBadIdentifierOutsideValueAndLoop()
+    Public Sub TIFF_ParserRejectsBadIdentifierOutsideValueAndLoop_AndSizesValuesByType()
         Assert.Throws(Of Exception)(Sub() Parse(43, 4, 0, 0))
         Dim Good As TIFFParser.IFDEntry = Assert.Single(Parse(42, 6, 20, 0).ReadIFDEntries())
         Assert.Equal(6, Good.DirectoryEntries(0).Value.Length)
         Assert.Throws(Of Exception)(Sub() Parse(42, 7, 20, 0).ReadIFDEntries())
         Assert.Throws(Of Exception)(Sub() Parse(42, 2, 0, 8).ReadIFDEntries())
+        ' Three shorts take 6 bytes: they lie at the offset, and are written there whole.
+        Assert.Equal(6, Parse(42, 3, 20, 0, 3).ReadIFDEntries()(0).DirectoryEntries(0).Value.Length)
+        Dim MS As New MemoryStream
+        Dim Shorts As New TIFFParser.DirectoryEntry(300, TIFFParser.IFDTypes.Short, New Byte() {1, 0, 2, 0, 3, 0}, 3)
+        Shorts.Write(MS, 0) : Shorts.WriteValue(MS)
+        MS.Position = 0
+        Assert.Equal(New Byte() {1, 0, 2, 0, 3, 0}, TIFFParser.DirectoryEntry.FromStream(MS).Value)
     End Sub
 
 End Class

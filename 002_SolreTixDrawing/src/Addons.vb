@@ -22,9 +22,12 @@ Public Class Addons
         Dim Files As String() = System.IO.Directory.GetFiles(Directory, "*.dll")
         For i As Integer = 0 To Files.GetUpperBound(0)
             ' LoadFile needs an absolute path, hence FullName. A .dll that is not an assembly
-            ' throws and ends the load, with earlier files already added.
-            Dim Addon As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile((New System.IO.FileInfo(Files(i))).FullName)
-            Me.Add(Addon)
+            ' is passed over, and the files after it still load.
+            Try
+                Dim Addon As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile((New System.IO.FileInfo(Files(i))).FullName)
+                Me.Add(Addon)
+            Catch ex As BadImageFormatException
+            End Try
         Next
     End Sub
 

@@ -100,7 +100,7 @@ Public Class Artist
                 If Codec.FormatID.ToString = ImageFormat.ImageFormat.Guid.ToString Then Exit For
             Next
             ' One parameter slot is enough: only the SaveFlag is set, and it is replaced
-            ' between the first frame and the rest.
+            ' between the first frame, the rest and the closing flush.
             EParams = New System.Drawing.Imaging.EncoderParameters(1)
         End If
         For Entry As Integer = 0 To Workspaces.Count - 1
@@ -120,15 +120,28 @@ Public Class Artist
                         System.Drawing.Imaging.Encoder.SaveFlag, System.Drawing.Imaging.EncoderValue.FrameDimensionPage)
                 Else 'We are adding the frame.
                     'Add the frame to the image.
-                    CopyWorkspace.SaveAdd(Workspaces(Entry).CreateCopy, EParams)
+                    Dim Frame As Bitmap = Workspaces(Entry).CreateCopy
+                    CopyWorkspace.SaveAdd(Frame, EParams)
+                    Frame.Dispose()
                 End If
             Else 'The user wants the file saved without multiframe.
                 'Check if we are on the first frame, because it was already created
-                If Entry > 0 Then CopyWorkspace = Workspaces(Entry).CreateCopy
+                If Entry > 0 Then CopyWorkspace.Dispose() : CopyWorkspace = Workspaces(Entry).CreateCopy
                 'Save the file
                 CopyWorkspace.Save(IO.Path.Combine(Dialog.SelectedFolder, Workspaces(Entry).Name & "." & ImageFormat.DefaultExtension), ImageFormat.ImageFormat)
             End If
         Next
+        If Dialog.UseMultiframe = True Then
+            ' A flush after the last frame finishes the multi-page file and closes it.
+            EParams.Param(0) = New System.Drawing.Imaging.EncoderParameter( _
+                System.Drawing.Imaging.Encoder.SaveFlag, System.Drawing.Imaging.EncoderValue.Flush)
+            Try
+                CopyWorkspace.SaveAdd(EParams)
+            Catch ex As NotImplementedException
+                'Mono's GDI+ writes the file whole on each save and has no flush
+            End Try
+        End If
+        CopyWorkspace.Dispose()
     End Sub
     ''' <summary>
     ''' The new workspace is appended at the end, and the selection does not change.

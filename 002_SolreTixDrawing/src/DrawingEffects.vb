@@ -27,6 +27,9 @@ Public Module DrawingEffects
             ' move to the bottom left 
             arcRect.X = BaseRect.Left
             .AddArc(arcRect, 90, 90)
+
+            ' close the figure, so the left edge joins the first arc
+            .CloseFigure()
         End With
 
         Return path

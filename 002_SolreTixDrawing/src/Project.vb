@@ -163,14 +163,18 @@ Public NotInheritable Class Project
                 FirstImageBitmap.Save(MS, bmEncoder, params)
             Else
                 params.Param(0) = New EncoderParameter(System.Drawing.Imaging.Encoder.SaveFlag, EncoderValue.FrameDimensionPage)
+                Dim PageBitmap As Bitmap = Workspaces(x).CreateCopy
                 Try
-                    FirstImageBitmap.SaveAdd(Workspaces(x).CreateCopy, params)
+                    FirstImageBitmap.SaveAdd(PageBitmap, params)
                 Catch ex As NotImplementedException
                     'Mono's GDI+ cannot add frames: the image keeps the first page only
                     Exit For
+                Finally
+                    PageBitmap.Dispose()
                 End Try
             End If
         Next
+        FirstImageBitmap.Dispose()
         'After we're done saving our pages, splice the data into the first image
 
         Dim spliceStream As New TIFFSplicer(MS)
@@ -237,10 +241,16 @@ Public NotInheritable Class Project
 
         Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As System.Type
             Dim ReturnType As System.Type = System.Type.GetType(typeName)
+            ' Of the framework's own types a project holds values and collections only; others
+            ' (delegates, identities, ...) could run code while they are read.
+            If ReturnType IsNot Nothing AndAlso ReturnType.Assembly Is GetType(Object).Assembly AndAlso _
+                Not (ReturnType.IsValueType OrElse ReturnType.Namespace Like "System.Collections*") Then ReturnType = Nothing
             If ReturnType Is Nothing Then
                 Try
-                    Dim Assembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(assemblyName)
-                    ReturnType = Assembly.GetType(typeName)
+                    ' No assembly is loaded by name: of the others only the drawing one, which holds
+                    ' the sizes, colours and images, and the add-ons below are looked in.
+                    Dim Assembly As System.Reflection.Assembly = GetType(Bitmap).Assembly
+                    If New System.Reflection.AssemblyName(assemblyName).Name = Assembly.GetName.Name Then ReturnType = Assembly.GetType(typeName)
                 Catch
                 End Try
             End If
@@ -260,7 +270,7 @@ Public NotInheritable Class Project
     End Class
 
     Public Sub Open(ByVal Filename As String, ByVal Addons As Addons)
-        Dim FromStream As New FileStream(Filename, IO.FileMode.Open)
+        Dim FromStream As New FileStream(Filename, IO.FileMode.Open, IO.FileAccess.Read)
         Try
             Open(FromStream, Addons)
         Finally
@@ -396,6 +406,9 @@ Public NotInheritable Class Project
 
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' The stylus stops and lets go of this project, so it raises no more of its events.
+        Me.Stylus.Enabled = False
+        Me.Stylus.AsyncPluginCollection.Remove(Me)
         _Surface = Nothing
         _Tool = Nothing
     End Sub

@@ -42,28 +42,30 @@ Public Class ProjectPrinter
 #End Region
 
     Public Function Print() As Boolean
-        Dim PrintDialog As New ProjectPrintDialog
-        Dim Result As System.Windows.Forms.DialogResult = PrintDialog.ShowDialog(Me.Project, Me.Document.PrinterSettings)
-        Select Case Result
-            Case Windows.Forms.DialogResult.OK, Windows.Forms.DialogResult.Retry
-                PrintStyle = PrintDialog.PrintStyle
-                If Result = System.Windows.Forms.DialogResult.Retry Then
-                    ShowPreview()
-                    Return Print()
-                End If
-                Me.Document.Print()
-                Return True
-            Case Windows.Forms.DialogResult.Cancel
+        Using PrintDialog As New ProjectPrintDialog
+            Dim Result As System.Windows.Forms.DialogResult = PrintDialog.ShowDialog(Me.Project, Me.Document.PrinterSettings)
+            Select Case Result
+                Case Windows.Forms.DialogResult.OK, Windows.Forms.DialogResult.Retry
+                    PrintStyle = PrintDialog.PrintStyle
+                    If Result = System.Windows.Forms.DialogResult.Retry Then
+                        ShowPreview()
+                        Return Print()
+                    End If
+                    Me.Document.Print()
+                    Return True
+                Case Windows.Forms.DialogResult.Cancel
 
-                Return False
+                    Return False
 
-        End Select
+            End Select
+        End Using
     End Function
 
     Public Sub ShowPreview()
         Dim PrintPreviewDialog As New PrintPreviewDialog
         PrintPreviewDialog.Document = Me.Document
         PrintPreviewDialog.ShowDialog()
+        PrintPreviewDialog.Dispose()
     End Sub
 
     Protected Overridable Sub BeginPrint(ByVal sender As Object, ByVal e As PrintEventArgs)

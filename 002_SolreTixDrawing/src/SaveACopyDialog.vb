@@ -110,6 +110,7 @@ Partial Public Class SaveACopyDialog
             Me.DialogResult = DialogResult.OK
             Me.Close()
         End If
+        Dialog.Dispose()
 
     End Sub
 

@@ -114,6 +114,9 @@ Public Class Surface : Inherits Control
                     m = Project.SelectedWorkspace.ScaleToWidth(ParentSize.Width)
                 Case MagnificationModes.Custom
                     m = Project.SelectedWorkspace.ScaleTransform(Magnification, Magnification)
+                Case Else
+                    ' The modes with no layout of their own keep the workspace's current scale.
+                    m = Project.SelectedWorkspace.Transformed
             End Select
 
             Me.Size = Project.SelectedWorkspace.ScaledSize
@@ -121,7 +124,7 @@ Public Class Surface : Inherits Control
             ' Width mode pins the surface to the origin so the parent scrolls from the top; the
             ' other modes centre it.
             Select Case Me.MagnificationMode
-                Case MagnificationModes.Custom, MagnificationModes.WholeWorkspace
+                Case MagnificationModes.Custom, MagnificationModes.WholeWorkspace, MagnificationModes.TwoPerPage, MagnificationModes.FourPerPage
                     Me.PositionToCenter()
                 Case MagnificationModes.WorkspaceWidth
                     Me.Location = Point.Empty

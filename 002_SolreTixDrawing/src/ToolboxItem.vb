@@ -173,13 +173,15 @@ Public Class ToolboxItems
             Dim IntTypeFilter As New TypeFilter(AddressOf Me.InterfaceTypeFilter)
 
             Dim AppTypes As Type() = FromAssembly.GetTypes()
+            ' Providers are counted over the whole assembly, since each type lists the interface once.
+            Dim Providers As Integer = Array.FindAll(AppTypes, Function(T) T.FindInterfaces(IntTypeFilter, Criteria(0)).Length > 0).Length
             For A As Integer = 0 To AppTypes.GetUpperBound(0)
                 ' Matching is by full interface name, not type identity. Criteria is that
                 ' name.
                 Dim Interfaces As Type() = AppTypes(A).FindInterfaces(IntTypeFilter, GetType(IAddonProvider).FullName)
                 If Interfaces.Length > 0 Then
 
-                    If Interfaces.Length = 1 Then
+                    If Providers = 1 Then
                         Try
                             Dim oAddOn As Object = AppTypes(A).GetConstructor(Type.EmptyTypes).Invoke(Nothing)
                             Dim oIAddon As IAddonProvider = DirectCast(oAddOn, IAddonProvider)
@@ -200,7 +202,7 @@ Public Class ToolboxItems
 
                     Else
                         Throw New AddonLibraryLoadFailedException(FromAssembly, _
-                                                                  "This assembly should contain only one type which derives from interface 'IAddonProvider', but this assembly contains " & Interfaces.Length & " types which derive from that interface.")
+                                                                  "This assembly should contain only one type which derives from interface 'IAddonProvider', but this assembly contains " & Providers & " types which derive from that interface.")
                     End If
 
                 End If

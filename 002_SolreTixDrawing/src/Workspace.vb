@@ -158,6 +158,8 @@ Public NotInheritable Class Workspace
             If Not Value Is Nothing Then
                 Me.BackgroundStyle = BackgroundStyles.Image
             Else
+                ' With its image gone, an Image page falls back to its solid colour.
+                If _BackgroundStyle = BackgroundStyles.Image Then _BackgroundStyle = BackgroundStyles.SolidColor
 
                 ' Refresh visuals
                 Me.Project.Refresh(False)
@@ -307,9 +309,11 @@ Public NotInheritable Class Workspace
                 ' ScaledSize.Height 240 give 15 px, so 16 lines from y 15 to 240.
                 Dim InterlineSpace As Integer = (30 * Me.ScaledSize.Height) / Me.Size.Height
 
+                Dim LinePen As New Pen(Color.LightSteelBlue)
                 For A As Integer = 1 To Me.ScaledSize.Height / InterlineSpace
-                    G.DrawLine(New Pen(Color.LightSteelBlue), 0, A * InterlineSpace, Me.ScaledSize.Width, A * InterlineSpace)
+                    G.DrawLine(LinePen, 0, A * InterlineSpace, Me.ScaledSize.Width, A * InterlineSpace)
                 Next
+                LinePen.Dispose()
 
             Case BackgroundStyles.Image
                 ' Only the image is drawn through the view matrix. The transform is reset
@@ -353,12 +357,14 @@ Public NotInheritable Class Workspace
         ' Renders at full page size, then stretches to newSize without keeping the aspect
         ' ratio.
         Dim ThumbnailBitmap As New Bitmap(OriginalBitmap, newSize.Width, newSize.Height)
+        OriginalBitmap.Dispose()
         Return ThumbnailBitmap
     End Function
 
     Public Function CreateCopy() As Bitmap
-        ' Rendering happens at 1:1 and the saved view matrix is put back afterwards.
+        ' Rendering happens at 1:1 and the saved view matrix and scaled size are put back afterwards.
         Dim OriginalTransform As Drawing2D.Matrix = Me.Transformed.Clone()
+        Dim OriginalScaledSize As Size = Me._ScaledSize
         Me.ScaleTransform(1, 1)
 
         Dim Bitmap As New Bitmap(Me.Size.Width, Me.Size.Height)
@@ -366,8 +372,10 @@ Public NotInheritable Class Workspace
 
         ' No drawing events, so event handlers do not paint into the exported bitmap.
         Me.Draw(G, False, True, Layer.RenderDestinations.Bitmap)
+        G.Dispose()
 
         Me.Transform(OriginalTransform)
+        Me._ScaledSize = OriginalScaledSize
 
         Return Bitmap
     End Function

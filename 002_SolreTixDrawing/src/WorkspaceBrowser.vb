@@ -157,6 +157,7 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
     ''' </summary>
     Public Sub Reset()
         _DisplayProject = Nothing
+        If _Thumbnails Is Nothing Then _Thumbnails = New ThumbnailCollection
         _Thumbnails.Clear()
         FinalThumbnailLayout = Nothing
     End Sub
@@ -175,6 +176,8 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
     ''' </summary>
     Public Sub CreateThumbnailInfo(ByVal RenderFinal As Boolean, ByVal UpdateThumbnailCache As Boolean)
         If Me.Idle Then Exit Sub
+        ' With no workspace left the loop below never runs, so every entry goes here.
+        If DisplayProject.Workspaces.Count = 0 Then Thumbnails.Clear()
 
         Dim CanCreate As Boolean
         Dim j As Integer
@@ -236,7 +239,9 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
                 If Thumbnail.Selected = True Then SelectionPen.Color = Color.DarkGreen
         End Select
 
-        G.DrawPath(SelectionPen, CreateRoundedRectangle(Rectangle.Round(SelectionRect), 8))
+        Dim SelectionPath As GraphicsPath = CreateRoundedRectangle(Rectangle.Round(SelectionRect), 8)
+        G.DrawPath(SelectionPen, SelectionPath)
+        SelectionPath.Dispose() : BlueSelectionPen.Dispose() : LightSelectionPen.Dispose()
 
         ' Draw the 'checked' image if we are in check style
         Select Case Me.Style
@@ -244,6 +249,7 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
                 Dim CheckImg As New Bitmap(Me.GetType, "GreenCheck.png")
                 ' The 30 px check overhangs the selection box by 3 px to the right and bottom.
                 If Thumbnail.Selected = True Then G.DrawImage(CheckImg, New Rectangle(CInt(SelectionRect.Right - 27), CInt(SelectionRect.Bottom - 27), 30, 30))
+                CheckImg.Dispose()
         End Select
 
         ' Draw the thumbnail title
@@ -252,7 +258,9 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
         StringFormat.Alignment = StringAlignment.Center
         ' The title sits bottom-centred inside the selection box, over the lower part of the
         ' thumbnail.
-        G.DrawString(Thumbnail.Text, New Font("Tahoma", 7.5, FontStyle.Regular, GraphicsUnit.Point), Brushes.Black, SelectionRect, StringFormat)
+        Dim TitleFont As New Font("Tahoma", 7.5, FontStyle.Regular, GraphicsUnit.Point)
+        G.DrawString(Thumbnail.Text, TitleFont, Brushes.Black, SelectionRect, StringFormat)
+        TitleFont.Dispose() : StringFormat.Dispose()
 
     End Sub
 
@@ -295,6 +303,7 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
         ' this also gives a 4x4 bitmap instead of an invalid zero-sized one.
         UnionRect.Inflate(2, 2)
 
+        If FinalThumbnailLayout IsNot Nothing Then FinalThumbnailLayout.Dispose()
         FinalThumbnailLayout = New Bitmap(UnionRect.Width, UnionRect.Height)
 
         ' Create the layout
@@ -304,6 +313,7 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
             If Thumbnails(i) Is Nothing Then Continue For
             RenderThumbnail(G, Thumbnails(i), UpdateCachedThumbnail)
         Next
+        G.Dispose()
 
 
         ' Resize to the appropriate amount of space needed
@@ -388,7 +398,10 @@ Public Class WorkspaceBrowser : Inherits ScrollableControl
             Get
                 ' True regenerates the bitmap at the current ThumbnailSize; otherwise the bitmap
                 ' from construction or the last update is returned.
-                If UpdateCached = True Then CachedThumbnail = Workspace.CreateThumbnail(Me.ThumbnailSize)
+                If UpdateCached = True Then
+                    CachedThumbnail.Dispose()
+                    CachedThumbnail = Workspace.CreateThumbnail(Me.ThumbnailSize)
+                End If
 
                 Return CachedThumbnail
             End Get

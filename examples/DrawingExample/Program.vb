@@ -23,6 +23,8 @@ Public Class Program : Inherits Form
         Controls.Add(SaveButton)
 
         Dim Artist As Artist = Surface.Artist
+        ' The line layers saved in the project come from this program, its add-on.
+        Artist.Addons.Add(GetType(LineTool).Assembly)
         If IO.File.Exists(File) Then
             Artist.OpenProject(File)
         Else

@@ -94,20 +94,20 @@ Public Class TIFFParser
             _Offset = Offset
             _Count = Count
 
-            ' Count is compared, not the byte size. More than 4 means the last field holds an
-            ' offset; otherwise the 4 raw bytes are the value.
-            If Count > 4 Then
+            ' Values of more than 4 bytes lie at the offset the last field holds; otherwise the
+            ' 4 raw bytes are the value.
+            If Not ValueWithinField Then
                 'value is at offset
                 Dim vO As Integer = BitConverter.ToInt32(ValueOffset, 0)
                 ' Rejects offsets outside the stream and values that run past its end, for example
-                ' offset 90 with Count 20 in a 100-byte stream.
-                If vO < 0 OrElse vO > Reader.BaseStream.Length OrElse Count > Reader.BaseStream.Length - vO Then
+                ' offset 90 with 20 bytes in a 100-byte stream.
+                If vO < 0 OrElse vO > Reader.BaseStream.Length OrElse ByteSize > Reader.BaseStream.Length - vO Then
                     Throw New Exception("Directory entry value lies outside the TIFF data.")
                 End If
                 _ValueOffset = vO
                 ' Leaves the stream after the value, not after the entry.
                 Reader.BaseStream.Seek(vO, IO.SeekOrigin.Begin)
-                ReDim _Value(Count - 1)
+                ReDim _Value(ByteSize - 1)
                 Reader.BaseStream.Read(_Value, 0, _Value.Length)
             Else
                 'Value
@@ -210,7 +210,21 @@ Public Class TIFFParser
 
         Public ReadOnly Property ValueWithinField() As Boolean
             Get
-                Return Count <= 4
+                Return ByteSize <= 4
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Bytes the value takes: Count elements of the Type's size, e.g. three shorts take 6.
+        ''' </summary>
+        Public ReadOnly Property ByteSize() As Integer
+            Get
+                Select Case Type
+                    Case IFDTypes.Short, IFDTypes.SShort : Return Count * 2
+                    Case IFDTypes.Long, IFDTypes.SLong, IFDTypes.Float : Return Count * 4
+                    Case IFDTypes.Rational, IFDTypes.SRational, IFDTypes.Double : Return Count * 8
+                    Case Else : Return Count
+                End Select
             End Get
         End Property
 
