@@ -118,7 +118,7 @@ Public Class InkTests
         End Using
     End Sub
 
-    ' L12: Text mode takes typed text; an ink input brings back Pen mode showing its ink.
+    ' L12: Text mode takes typed text; an ink input brings back Pen mode showing its ink, a text input Text mode showing its text.
     <Fact>
     Public Sub L12_TextModeThenAnInkInputShowsTheInkInPenMode()
         Dim Area As New HandwritingArea With {.Bounds = New Rectangle(0, 0, 200, 60), .FillColor = Color.White}
@@ -140,6 +140,11 @@ Public Class InkTests
             Assert.False(Box.Visible)
             Assert.Same(Source.Ink, Area.Ink)
             Assert.InRange(Darkest(Area, 60, 25, 35), 0, 60)
+
+            Dim Typed As New MultipleInput With {.InputType = MultipleInput.InputTypes.TextOnly, .Text = "typed"}
+            Area.Input = Typed
+            Assert.Equal("typed", Box.Text)
+            Assert.Equal("typed", Typed.Text)
         End Using
     End Sub
 

@@ -75,7 +75,7 @@ Public Class SuiteTests
         Dim cancel As DialogResult = CoolMessageBox.ShowYesNoCancelDialog("Save changes?", String.Join(" ", Enumerable.Repeat("The drawing has changed since it was last saved.", 6)), "Save", "Discard", "Keep")
 
         Assert.Equal({"OK|True|True", "No,Yes|True|True", "Keep,Discard,Save|True|True"}, seen)
-        Assert.Equal({DialogResult.Yes, DialogResult.No, DialogResult.Cancel}, {ok, no, cancel})
+        Assert.Equal({DialogResult.OK, DialogResult.No, DialogResult.Cancel}, {ok, no, cancel})
         Assert.True(growth(2) > 3 * growth(0), "the long body takes several lines")
     End Sub
 
@@ -89,6 +89,8 @@ Public Class SuiteTests
             dropdown.Refresh()
             Dim changes As Integer
             AddHandler dropdown.SelectedDrawingIconChanged, Sub() changes += 1
+            Dim offThread As Boolean
+            AddHandler dropdown.Invalidated, Sub() offThread = offThread OrElse dropdown.InvokeRequired
 
             ' Width 200: the arrow at x=181, the pointer, eraser and pen at 161, 141 and 121 (18 px highlight from x-1, y=1).
             Dim painted As Bitmap = Snap(dropdown)
@@ -108,18 +110,24 @@ Public Class SuiteTests
             Mouse(dropdown, "MouseDown", 60, 8)
             Assert.False(dropdown.Expanded)
             Assert.True(dropdown.Height < 40)
+            ' Hovering the folded box fades it in; the fader's repaints are made on the UI thread.
+            Mouse(dropdown, "MouseEnter", 60, 8)
             Mouse(dropdown, "MouseDown", 60, 8)
             Assert.Equal(New Size(200, 120), dropdown.Size)
             Assert.Equal(1, changes)
 
             ' Disposing ends the fader, whether it waits suspended or, just made, is still fading in.
+            ' An undisposed one would keep the process alive unless its thread is a background one.
             Dim fresh As New HandwritingDropdown()
             Dim faders As Thread() = {Fader(dropdown), Fader(fresh)}
+            Assert.True(faders(1).IsBackground)
             ' Its fading repaints go through the UI thread, so the wait keeps the messages flowing.
             Assert.True(SpinWait.SpinUntil(Function()
                                                Application.DoEvents()
-                                               Return faders(0).ThreadState = ThreadState.Suspended
+                                               Return faders(0).ThreadState.HasFlag(ThreadState.Suspended)
                                            End Function, 2000), "the fader waits suspended")
+            Application.DoEvents()
+            Assert.False(offThread, "the fader repaints on the UI thread")
             dropdown.Dispose()
             fresh.Dispose()
             Assert.True(faders.All(Function(t) t.Join(2000)), "the fader threads end")

@@ -42,7 +42,9 @@ Partial Public Class CoolMessageBox
             .ResizeFormToFit()
 
             ' display
-            Return .ShowDialog()
+            Dim Result As DialogResult = .ShowDialog()
+            .Dispose()
+            Return Result
         End With
 
     End Function
@@ -51,7 +53,10 @@ Partial Public Class CoolMessageBox
                                         ByVal Body As String, _
                                         Optional ByVal OKButtonText As String = "OK") As DialogResult
 
-        Return ShowYesNoCancelDialog(Title, Body, OKButtonText, "", "")
+        ' The OK caption is on the Yes button, so its Yes is returned as OK.
+        Dim Result As DialogResult = ShowYesNoCancelDialog(Title, Body, OKButtonText, "", "")
+        If Result = DialogResult.Yes Then Return DialogResult.OK
+        Return Result
 
     End Function
 
@@ -105,6 +110,7 @@ Partial Public Class CoolMessageBox
                 b.Width = CInt(size.Width + 15)
             End If
         Next
+        g.Dispose()
     End Sub
 
 #End Region

@@ -27,6 +27,7 @@ Partial Public Class ExceptionNotifier
             End If
             ' This blocks the calling thread until the user closes the window.
             .ShowDialog()
+            .Dispose()
         End With
 
     End Sub

@@ -74,6 +74,7 @@ Public Class FormPictureEffect
             ' control with a 128x128 Size draws at (182,82), so 10 pixels are clipped on each
             ' side.
             g.DrawImage(Me.Image, New Rectangle(Me.Effect.Width - Me.Size.Width + p.Width, Me.Effect.Height - Me.Size.Height + p.Height, Me.Size.Width, Me.Size.Height), 0, 0, Me.Image.Width, Me.Image.Height, System.Drawing.GraphicsUnit.Pixel, ia)
+            ia.Dispose()
         End If
     End Sub
     Private Sub _Effect_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Effect.Resize

@@ -26,6 +26,7 @@ Public Class HandwritingArea
 	Private _Input As MultipleInput
 	Private ModeRegions(2) As Region
 	Private InputRectangle As Rectangle
+	Private TextFont As New Font("Tahoma", 11, FontStyle.Regular, GraphicsUnit.Point)
 
 	Sub New()
 		Me.SetStyle(ControlStyles.DoubleBuffer, True)
@@ -67,7 +68,7 @@ Public Class HandwritingArea
 		' refreshed before others hear the event.
 		AddHandler HandwritingAreaChanged, AddressOf HandwritingChanged
 
-		Me.Collector.Enabled = True
+		Me.Collector.Enabled = Me.Mode <> HandwritingModes.Text
 	End Sub
 
 	Private Sub HandwritingChanged()
@@ -102,7 +103,7 @@ Public Class HandwritingArea
 			' InkOverlay only accepts a new Ink while disabled.
 			Me.Collector.Enabled = False
 			Me.Collector.Ink = Value
-			Me.Collector.Enabled = True
+			Me.Collector.Enabled = Me.Mode <> HandwritingModes.Text
 			Me.Refresh()
 		End Set
 	End Property
@@ -128,7 +129,7 @@ Public Class HandwritingArea
 					Me.TextArea.Location = New Point(Me.InputRectangle.X + 13, Me.InputRectangle.Y + 3)
 					Me.TextArea.Size = New Size(Me.InputRectangle.Width - 26, Me.InputRectangle.Height - 3)
 					Me.TextArea.BackColor = Me.FillColor
-					Me.TextArea.Font = New Font("Tahoma", 11, FontStyle.Regular, GraphicsUnit.Point)
+					Me.TextArea.Font = Me.TextFont
 					If Me.RecognizerAvailable Then
 						Me.TextArea.Text = Me.Recognize
 					End If
@@ -155,6 +156,10 @@ Public Class HandwritingArea
 		End Get
 		Set(ByVal Value As MultipleInput)
 			Me._Input = Value
+			' Switching mode or setting the text here would raise HandwritingAreaChanged, which
+			' rewrites this same Input, so Updating is set while assigning.
+			Dim WasUpdating As Boolean = Me.Updating
+			Me.Updating = True
 
 			' A missing Ink is replaced with a new one and written back into Value.
 			If ((Value.InputType = MultipleInput.InputTypes.InkOnly) Or (Value.InputType = MultipleInput.InputTypes.InkWithRecognizedText)) Then
@@ -168,10 +173,9 @@ Public Class HandwritingArea
 				Me.Mode = HandwritingModes.Pen
 			End If
 
-			' Switching mode or setting the text here can raise HandwritingAreaChanged, which
-			' rewrites this same Input. Set Updating while assigning to avoid that.
 			If Value.InputType = MultipleInput.InputTypes.TextOnly Then Me.Mode = HandwritingModes.Text
 			Me.TextArea.Text = Value.Text
+			Me.Updating = WasUpdating
 		End Set
 	End Property
 
@@ -243,9 +247,8 @@ Public Class HandwritingArea
 				' check keeps TopString from being read on Nothing. With no recognizer the
 				' text is "".
 				If Me.Collector.Ink.Strokes.Count > 0 AndAlso Me.RecognizerAvailable Then
-					Dim Recognizers As New Recognizers
-
-					Dim CurrentRecognizer = Recognizers.GetDefaultRecognizer
+					' The default recognizer found by the constructor.
+					Dim CurrentRecognizer = Me.Recognizer
 
 					Return Me.Recognize(CurrentRecognizer).TopString
 				Else
@@ -272,10 +275,11 @@ Public Class HandwritingArea
 	End Function
 
 	Private Function RenderCaption(ByVal G As Graphics) As Rectangle
-		Dim Path As New Drawing2D.GraphicsPath
-		Path.AddString(Me.Text, Me.Font.FontFamily, Me.Font.Style, Me.Font.Size, New PointF(0, 0), New StringFormat)
-		G.FillPath(New SolidBrush(Me.ForeColor), Path)
-		Return Rectangle.Round(Path.GetBounds)
+		Using Path As New Drawing2D.GraphicsPath, Format As New StringFormat, Fill As New SolidBrush(Me.ForeColor)
+			Path.AddString(Me.Text, Me.Font.FontFamily, Me.Font.Style, Me.Font.Size, New PointF(0, 0), Format)
+			G.FillPath(Fill, Path)
+			Return Rectangle.Round(Path.GetBounds)
+		End Using
 	End Function
 
 	Private Sub RenderWritingArea(ByVal G As Graphics, ByVal Rect As Rectangle)
@@ -286,8 +290,12 @@ Public Class HandwritingArea
 		End With
 
 		Dim Path = DrawingEffects.CreateRoundedRectangle(Rect, 13)
-		G.FillPath(New SolidBrush(Me.FillColor), Path)
+		Using Fill As New SolidBrush(Me.FillColor)
+			G.FillPath(Fill, Path)
+		End Using
 		G.DrawPath(BorderPen, Path)
+		BorderPen.Dispose()
+		Path.Dispose()
 
 		If Me.RecognizerAvailable Then
 			Dim CurrentX As Integer = Rect.Right - 19
@@ -300,9 +308,11 @@ Public Class HandwritingArea
 				Dim CurrentMode = CType(C, HandwritingModes)
 
 				Dim CurrentPoint As New Point(CurrentX, Rect.Top + ((Rect.Height / 2) - (AreaSize.Height / 2)))
+				Dim AreaPoint As Point = CurrentPoint
 				If Me.Mode = CurrentMode Then
 					Path = DrawingEffects.CreateRoundedRectangle(New Rectangle(CurrentPoint, AreaSize), 4)
 					G.FillPath(Brushes.LightGray, Path)
+					Path.Dispose()
 				End If
 
 				CurrentPoint.X += (AreaSize.Width / 2) - (ImageSize.Width / 2)
@@ -310,16 +320,22 @@ Public Class HandwritingArea
 
 				Select Case CurrentMode
 					Case HandwritingModes.Pen
-						G.DrawImage(Me.PenImage, New Rectangle(CurrentPoint, ImageSize))
+						Using Image As Bitmap = Me.PenImage
+							G.DrawImage(Image, New Rectangle(CurrentPoint, ImageSize))
+						End Using
 					Case HandwritingModes.Eraser
-						G.DrawImage(Me.EraserImage, New Rectangle(CurrentPoint, ImageSize))
+						Using Image As Bitmap = Me.EraserImage
+							G.DrawImage(Image, New Rectangle(CurrentPoint, ImageSize))
+						End Using
 					Case HandwritingModes.Text
-						G.DrawImage(Me.TextBoxImage, New Rectangle(CurrentPoint, ImageSize))
+						Using Image As Bitmap = Me.TextBoxImage
+							G.DrawImage(Image, New Rectangle(CurrentPoint, ImageSize))
+						End Using
 				End Select
 
 				' The index equals the enum value, so the mouse handlers can map a hit
 				' straight to a mode.
-				Me.ModeRegions(C) = New Region(New Rectangle(CurrentPoint, AreaSize))
+				Me.ModeRegions(C) = New Region(New Rectangle(AreaPoint, AreaSize))
 				' The last icon takes no step, so CurrentX stays at the Text icon's left edge.
 				If C <> 2 Then CurrentX -= (AreaSize.Width + 1)
 			Next
@@ -352,6 +368,7 @@ Public Class HandwritingArea
 		' converted as a point, which turns it into a pixel distance.
 		Me.Collector.Renderer.InkSpaceToPixel(G, Location)
 		Me.Collector.Renderer.InkSpaceToPixel(G, Size)
+		G.Dispose()
 
 		Rect = New Rectangle(Location, New Size(Size.X, Size.Y))
 
@@ -467,5 +484,6 @@ Public Class HandwritingArea
 		Me.RenderWritingArea(e.Graphics, WritingAreaSize)
 
 		Me.RenderInk(e.Graphics, Me.InputRectangle)
+		MyBase.OnPaint(e)
 	End Sub
 End Class

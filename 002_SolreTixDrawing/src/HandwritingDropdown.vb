@@ -22,6 +22,8 @@ Public Class HandwritingDropdown
 
         Me.FaderThread = New Thread(AddressOf Fader)
         Me.FaderThread.Name = "Handwriting Dropdown Fader"
+        ' A background thread, so one left waiting keeps no application from exiting.
+        Me.FaderThread.IsBackground = True
         ' Starts the fader thread at once, fading from 0 to the inactive opacity.
         Me.BeginFading(Me.InactiveOpacity)
     End Sub
@@ -168,28 +170,41 @@ Public Class HandwritingDropdown
     Private Sub RenderBorder(ByVal G As Graphics, ByVal Rect As Rectangle)
         Dim R As New Rectangle(Rect.X, Rect.Y, Rect.Width, Rect.Height)
 
-        Dim P As GraphicsPath = DrawingEffects.CreateRoundedRectangle(R, 4)
         ' Alpha is 255 × CurrentOpacity, so the fill ranges from roughly 30% to 70% opaque.
-        G.FillPath(New SolidBrush(Color.FromArgb(255 * Me.CurrentOpacity, Me.FillColor)), P)
+        Using P As GraphicsPath = DrawingEffects.CreateRoundedRectangle(R, 4), Fill As New SolidBrush(Color.FromArgb(255 * Me.CurrentOpacity, Me.FillColor))
+            G.FillPath(Fill, P)
+        End Using
 
     End Sub
     Private DrawingIconRegions() As Region
     Private Sub RenderHeader(ByVal G As Graphics)
-        G.DrawImage(Me.HandwritingImage, Me.CollapsedBounds.Left + 3, Me.CollapsedBounds.Top + 3)
+        Using Image As Bitmap = Me.HandwritingImage
+            G.DrawImage(Image, Me.CollapsedBounds.Left + 3, Me.CollapsedBounds.Top + 3)
+        End Using
 
         Dim header_path As New GraphicsPath()
         header_path.AddString(Me.Text, Me.Font.FontFamily, Me.Font.Style, 11, _
                         New PointF(Me.CollapsedBounds.Left + 20, Me.CollapsedBounds.Top + 3), _
                         New StringFormat())
         G.FillPath(Brushes.Black, header_path)
+        header_path.Dispose()
 
         Dim P As New Point(Me.CollapsedBounds.Right - 19, Me.CollapsedBounds.Top + 3)
         If Me.Expanded Then
-            G.DrawImage(Me.UpArrowImage, P)
+            Using Image As Bitmap = Me.UpArrowImage
+                G.DrawImage(Image, P)
+            End Using
         Else
-            G.DrawImage(Me.DownArrowImage, P)
+            Using Image As Bitmap = Me.DownArrowImage
+                G.DrawImage(Image, P)
+            End Using
         End If
 
+        If Not Me.DrawingIconRegions Is Nothing Then
+            For Each Old As Region In Me.DrawingIconRegions
+                Old.Dispose()
+            Next
+        End If
         If Me.ShowStandardDrawingIcons Then
             ' Regions are rebuilt on each paint, so mouse hit tests follow the last painted
             ' layout.
@@ -207,16 +222,24 @@ Public Class HandwritingDropdown
                 If Me.SelectedDrawingIcon = Icon Then
                     ' The 18 px highlight is centred horizontally on the 16 px icon (one pixel
                     ' each side). Its top is at y=1 and the icon's top at y=3.
-                    G.FillPath(New SolidBrush(Me.DrawingIconSelectionColor), DrawingEffects.CreateRoundedRectangle(New Rectangle(CurrentRightBound + Me.DrawingIconSize.Width / 2 - Me.DrawingIconBorderSize.Width / 2, Me.DrawingIconSize.Height / 2 - Me.DrawingIconBorderSize.Height / 2 + 2, Me.DrawingIconBorderSize.Width, Me.DrawingIconBorderSize.Height), 4))
+                    Using Fill As New SolidBrush(Me.DrawingIconSelectionColor), Highlight As GraphicsPath = DrawingEffects.CreateRoundedRectangle(New Rectangle(CurrentRightBound + Me.DrawingIconSize.Width / 2 - Me.DrawingIconBorderSize.Width / 2, Me.DrawingIconSize.Height / 2 - Me.DrawingIconBorderSize.Height / 2 + 2, Me.DrawingIconBorderSize.Width, Me.DrawingIconBorderSize.Height), 4)
+                        G.FillPath(Fill, Highlight)
+                    End Using
                 End If
                 Dim IconBounds As New Rectangle(CurrentRightBound, Me.DrawingIconBorderSize.Height / 2 - Me.DrawingIconSize.Height / 2 + 2, Me.DrawingIconSize.Width, Me.DrawingIconSize.Height)
                 Select Case Icon
                     Case StandardDrawingIcons.Pen
-                        G.DrawImage(Me.PenImage, IconBounds)
+                        Using Image As Bitmap = Me.PenImage
+                            G.DrawImage(Image, IconBounds)
+                        End Using
                     Case StandardDrawingIcons.Eraser
-                        G.DrawImage(Me.EraserImage, IconBounds)
+                        Using Image As Bitmap = Me.EraserImage
+                            G.DrawImage(Image, IconBounds)
+                        End Using
                     Case StandardDrawingIcons.Pointer
-                        G.DrawImage(Me.PointerImage, IconBounds)
+                        Using Image As Bitmap = Me.PointerImage
+                            G.DrawImage(Image, IconBounds)
+                        End Using
                 End Select
                 ' The region index equals the enum value, which lets MouseDown assign the index
                 ' directly.
@@ -263,7 +286,7 @@ Public Class HandwritingDropdown
         Me.TargetOpacity = Opacity
         ' If the thread is suspended it is resumed, and if it was never started it is started. If
         ' it is still running, its loop reads the new target on its next check.
-        Select Case Me.FaderThread.ThreadState
+        Select Case Me.FaderThread.ThreadState And Not Threading.ThreadState.Background
             Case Threading.ThreadState.Suspended
                 Me.FaderThread.Resume()
             Case Threading.ThreadState.Unstarted
@@ -286,12 +309,13 @@ Public Class HandwritingDropdown
                         Else
                             Me.CurrentOpacity = Me.TargetOpacity
                         End If
-                        Me.Refresh()
+                        ' Painting belongs to the UI thread, so the repaint is posted to it.
+                        If Me.IsHandleCreated Then Me.BeginInvoke(New MethodInvoker(AddressOf Me.Refresh))
 
                         Thread.Sleep(10)
                     Loop Until Me.CurrentOpacity = Me.TargetOpacity
                     Me.CurrentOpacity = Me.TargetOpacity
-                    Me.Refresh()
+                    If Me.IsHandleCreated Then Me.BeginInvoke(New MethodInvoker(AddressOf Me.Refresh))
                 End If
                 ' The thread suspends itself until BeginFading resumes it.
                 Me.FaderThread.Suspend()
@@ -319,7 +343,7 @@ Public Class HandwritingDropdown
         MyBase.Dispose(disposing)
         If disposing Then
             ' A suspended thread cannot be aborted, so it is resumed first; one still fading is not.
-            If Me.FaderThread.ThreadState = Threading.ThreadState.Suspended Then Me.FaderThread.Resume()
+            If (Me.FaderThread.ThreadState And Not Threading.ThreadState.Background) = Threading.ThreadState.Suspended Then Me.FaderThread.Resume()
             Me.FaderThread.Abort()
         End If
     End Sub

@@ -215,7 +215,9 @@ Public Class NotebookPage
             Else
                 C = Me.LineColor
             End If
-            G.DrawLine(New Pen(C, 1), 0, Y, Me.Width, Y)
+            Using P As New Pen(C, 1)
+                G.DrawLine(P, 0, Y, Me.Width, Y)
+            End Using
         Next
 
         Me.Collector.Renderer.Draw(G, Me.Collector.Ink.Strokes)

@@ -2,6 +2,7 @@ Public Class ScreenCapturer
     Private Declare Function BitBlt Lib "gdi32" Alias "BitBlt" (ByVal hDestDC As IntPtr, ByVal x As Integer, ByVal y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hSrcDC As IntPtr, ByVal xSrc As Integer, ByVal ySrc As Integer, ByVal dwRop As Integer) As Integer
     Private Declare Function GetDesktopWindow Lib "user32" Alias "GetDesktopWindow" () As IntPtr
     Private Declare Function GetWindowDC Lib "user32" Alias "GetWindowDC" (ByVal hwnd As IntPtr) As IntPtr
+    Private Declare Function ReleaseDC Lib "user32" Alias "ReleaseDC" (ByVal hwnd As IntPtr, ByVal hdc As IntPtr) As Integer
     Private Declare Function GetWindowRect Lib "user32" (ByVal hwnd As IntPtr, ByRef lpRect As RECT) As IntPtr
     Private Declare Function GetActiveWindow Lib "user32" Alias "GetForegroundWindow" () As IntPtr
     Private Const SRCCOPY = &HCC0020
@@ -27,8 +28,8 @@ Public Class ScreenCapturer
             Return _DelayTime
         End Get
         Set(ByVal Value As Integer)
-            ' Must be zero or more, because the countdown stops only when TimeLeft reaches exactly
-            ' -1.
+            ' The countdown stops on the tick that takes TimeLeft below zero, so a negative value
+            ' stops it on the first tick.
             _DelayTime = Value
         End Set
     End Property
@@ -42,6 +43,8 @@ Public Class ScreenCapturer
         Dim a As Integer = BitBlt(hDest, 0, 0, B.Width, B.Height, hDesk, ActiveScreen.Bounds.X, ActiveScreen.Bounds.Y, SRCCOPY)
         ' The device context must be released before the bitmap is used again through GDI+.
         IGr.ReleaseHdc(hDest)
+        IGr.Dispose()
+        ReleaseDC(GetDesktopWindow, hDesk)
         Return B
     End Function
     Public Function CaptureActiveWindow() As Bitmap
@@ -60,6 +63,7 @@ Public Class ScreenCapturer
         Dim IGr As Graphics = Graphics.FromImage(B)
 
         IGr.DrawImage(ImageSource, 0, 0, selectionRectangle, GraphicsUnit.Pixel)
+        IGr.Dispose()
         Return B
     End Function
     Public Function CaptureSelection() As Bitmap
@@ -70,11 +74,13 @@ Public Class ScreenCapturer
         selectionForm.Location = ActiveScreen.Bounds.Location
         selectionForm.ShowDialog()
         Dim selectionRectangle As Rectangle = selectionForm.SelectionRect
-        ' Empty when no left-button drag happened before the mouse was released.
-        If selectionRectangle.IsEmpty Then Return Nothing
+        ' Without width or height when no left-button drag across both axes happened before the
+        ' mouse was released; no bitmap can have that size.
+        If selectionRectangle.Width = 0 Or selectionRectangle.Height = 0 Then Return Nothing
         Dim B As Bitmap = New Bitmap(selectionRectangle.Width, selectionRectangle.Height)
         Dim IGr As Graphics = Graphics.FromImage(B)
         IGr.DrawImage(ImageSource, 0, 0, selectionRectangle, GraphicsUnit.Pixel)
+        IGr.Dispose()
         Return B
     End Function
     Public Function ShowDialog(ByVal Owner As Form) As Bitmap
@@ -115,19 +121,23 @@ Public Class ScreenCapturer
         Dim b As New Bitmap(16, 16)
         Dim g As System.Drawing.Graphics = Graphics.FromImage(b)
         g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
-        g.DrawString(TimeLeft, New Font("Tahoma", 9, FontStyle.Bold, GraphicsUnit.Point), Brushes.Black, 0, 0)
+        Using f As New Font("Tahoma", 9, FontStyle.Bold, GraphicsUnit.Point)
+            g.DrawString(TimeLeft, f, Brushes.Black, 0, 0)
+        End Using
         NotifyTimer.Icon = Icon.FromHandle(b.GetHicon)
+        g.Dispose()
+        b.Dispose()
     End Sub
     Private Sub CaptureTimer_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles CaptureTimer.Elapsed
         SetNotifyIcon()
         TimeLeft -= 1
         ' With DelayTime 5 the icon shows 5 down to 0, and the timer stops on the sixth tick,
         ' about six seconds in.
-        If TimeLeft = -1 Then CaptureTimer.Stop()
+        If TimeLeft < 0 Then CaptureTimer.Stop()
     End Sub
     Private Sub NotifyTimer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles NotifyTimer.Click
-        ' The > 0 guard keeps TimeLeft from going below zero. Stopping tests for exactly -1, so a
-        ' lower value would never end the countdown.
+        ' The > 0 guard keeps a click from taking TimeLeft below zero; only a tick ends the
+        ' countdown, even when a click and a tick cross.
         If CaptureTimer.Enabled AndAlso TimeLeft > 0 Then
             TimeLeft -= 1
             SetNotifyIcon()

@@ -43,6 +43,9 @@ Public Class SmoothLabel
             TextLeft = Image.Width
         End If
         Dim Rect As New RectangleF(TextLeft, 0, Width - TextLeft, Height)
-        G.DrawString(Text, Font, New SolidBrush(ForeColor), Rect, F)
+        Using B As New SolidBrush(ForeColor)
+            G.DrawString(Text, Font, B, Rect, F)
+        End Using
+        F.Dispose()
     End Sub
 End Class
