@@ -55,7 +55,7 @@ Public Class ScribbleTests
         Public Sub Click(ByVal key As String)
             Dim area As Object = Me("_frmScribble_Toolbars_Dock_Area_Top")
             GetType(UltraToolbarsDockArea).GetMethod("ClickTool", Hidden).Invoke(area, {Bars.Tools(key), area})
-            ' The click handler detaches itself; the timer attaches it again.
+            ' The click handler detaches itself while it runs and attaches itself again at its end.
             Dim handler As FieldInfo = GetType(UltraToolbarsManager).GetField("ToolClickEvent", Hidden)
             Wait(Function() Form.IsDisposed OrElse handler.GetValue(Bars) IsNot Nothing)
         End Sub
@@ -152,6 +152,16 @@ Public Class ScribbleTests
             s.Run("Open", SavedNote(Path.Combine(folder, "visit.mgln"), "one", "two"))
             Assert.Equal("visit.mgln - GalroNor", s.Form.Text)
             Assert.Equal("two", s.Editor.Document.Pages(1).Text)
+
+            ' A missing file is reported and leaves the open note.
+            Dim shown As String = Nothing
+            Modal.Answer(Sub(box)
+                             shown = Modal.MessageText(box)
+                             box.Close()
+                         End Sub)
+            s.Run("Open", Path.Combine(folder, "gone.mgln"))
+            Assert.StartsWith("Unable to open file: " & Path.Combine(folder, "gone.mgln"), shown)
+            Assert.Equal("visit.mgln - GalroNor", s.Form.Text)
         End Using
         Directory.Delete(folder, True)
     End Sub
@@ -219,6 +229,12 @@ Public Class ScribbleTests
             Assert.Equal("b.mgln -Galronor", s.Form.Text)
             Assert.False(s.Editor.Modified)
             Assert.Equal({"second", "copy"}, Reopened(Path.Combine(folder, "b.mgln")).Pages.Select(Function(p) p.Text))
+            ' A shorter note saved over the file leaves none of the old bytes behind.
+            s.Editor.Document.Pages(1).Text = ""
+            s.Click("Save")
+            Dim written As New MemoryStream
+            s.Editor.Document.Save(written)
+            Assert.Equal(written.ToArray(), File.ReadAllBytes(Path.Combine(folder, "b.mgln")))
         End Using
         Directory.Delete(folder, True)
     End Sub
@@ -296,6 +312,10 @@ Public Class ScribbleTests
                 Assert.Equal("export me", box.Text.TrimEnd())
             End Using
             Assert.Equal("export me", File.ReadAllText(Path.Combine(folder, "n.txt")))
+            page.Text = "short"
+            Scribble.PickFile(Path.Combine(folder, "n.txt"), 5, Sub(box) Modal.ClickButton(box, "OK"))
+            s.Click("Export")
+            Assert.Equal("short", File.ReadAllText(Path.Combine(folder, "n.txt")))
         End Using
         Directory.Delete(folder, True)
     End Sub
@@ -619,6 +639,8 @@ Public Class ScribbleTests
     Public Sub G17_ZoomInAndOutStepTheDropDownAndSetTheZoom()
         Using s As New Scribble()
             Dim zoom As ComboBoxTool = CType(s.Bars.Tools("ZoomDropDown"), ComboBoxTool)
+            ' Quick clicks, with no timer tick between them, each count.
+            CType(s("Timer1"), Timer).Enabled = False
             s.Click("ZoomIn")
             Assert.Equal(5, zoom.SelectedIndex)
             Assert.Equal(1.25F, s.Editor.Zoom)

@@ -52,7 +52,7 @@ Partial Public Class frmScribble
         Dim StateButtonTool8 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("Right", "Align")
         Dim StateButtonTool9 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("Center", "Align")
         Dim StateButtonTool10 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("Bullets", "")
-        Dim StateButtonTool11 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("NumberList", "Align")
+        Dim StateButtonTool11 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("NumberList", "")
         Dim FontListTool1 As Infragistics.Win.UltraWinToolbars.FontListTool = New Infragistics.Win.UltraWinToolbars.FontListTool("Fontname")
         Dim ComboBoxTool2 As Infragistics.Win.UltraWinToolbars.ComboBoxTool = New Infragistics.Win.UltraWinToolbars.ComboBoxTool("FoneSize")
         Dim PopupColorPickerTool1 As Infragistics.Win.UltraWinToolbars.PopupColorPickerTool = New Infragistics.Win.UltraWinToolbars.PopupColorPickerTool("Color")
@@ -231,7 +231,7 @@ Partial Public Class frmScribble
         Dim Appearance22 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance
         Dim StateButtonTool45 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("Center", "Align")
         Dim Appearance23 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance
-        Dim StateButtonTool46 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("NumberList", "Align")
+        Dim StateButtonTool46 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("NumberList", "")
         Dim Appearance24 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance
         Dim StateButtonTool47 As Infragistics.Win.UltraWinToolbars.StateButtonTool = New Infragistics.Win.UltraWinToolbars.StateButtonTool("Eraser2", "Eraser")
         Dim Appearance25 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance
@@ -641,7 +641,7 @@ Partial Public Class frmScribble
         StateButtonTool45.SharedProps.Caption = "Center"
         StateButtonTool45.SharedProps.Category = "Format"
         StateButtonTool45.SharedProps.DisplayStyle = Infragistics.Win.UltraWinToolbars.ToolDisplayStyle.ImageOnlyOnToolbars
-        StateButtonTool46.OptionSetKey = "Align"
+        StateButtonTool46.OptionSetKey = ""
         Appearance24.Image = CType(resources.GetObject("Appearance24.Image"), Object)
         StateButtonTool46.SharedProps.AppearancesSmall.Appearance = Appearance24
         StateButtonTool46.SharedProps.Caption = "NumberList"

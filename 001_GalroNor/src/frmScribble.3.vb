@@ -71,7 +71,7 @@ Partial Public Class frmScribble
             Me.Text = System.IO.Path.GetFileName(Me.Tag) & " -Galronor"
             Me.Scribble1.Document.Save(fstream)
             Me.Scribble1.Modified = False
-            Return False
+            Return True
 
         Catch ex As Exception
             MessageBox.Show(Me, "Unable to save file: " & Me.Tag & "" & Chr(10) & "" & ex.Message, "Error saving file", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
@@ -81,7 +81,7 @@ Partial Public Class frmScribble
             Catch ex As Exception
             End Try
         End Try
-        Return True
+        Return False
 
     End Function
 
@@ -96,8 +96,8 @@ Partial Public Class frmScribble
             If System.IO.Path.GetExtension(Me.OpenFileDialog1.FileName) = ".mgln" Then
 
                 Dim fstream As FileStream
-                fstream = New FileStream(Me.OpenFileDialog1.FileName, FileMode.Open, FileAccess.Read)
                 Try
+                    fstream = New FileStream(Me.OpenFileDialog1.FileName, FileMode.Open, FileAccess.Read)
 
                     ' Loaded into a separate Document first, so a file that fails to load leaves
                     ' the open document, title and Tag unchanged.
@@ -111,7 +111,7 @@ Partial Public Class frmScribble
                 Catch ex As Exception
                     MessageBox.Show(Me, "Unable to open file: " & Me.OpenFileDialog1.FileName & "" & Chr(10) & "" & ex.Message, "Error opening file", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                 Finally
-                    fstream.Dispose()
+                    If fstream IsNot Nothing Then fstream.Dispose()
                 End Try
             ElseIf System.IO.Path.GetExtension(Me.OpenFileDialog1.FileName) = ".tif" Then
                 ' The stationery is set before the image import; 3 is the image case in DoImport.
@@ -134,8 +134,8 @@ Partial Public Class frmScribble
         If System.IO.Path.GetExtension(filename) = ".mgln" Then
 
             Dim fstream As FileStream
-            fstream = New FileStream(filename, FileMode.Open, FileAccess.Read)
             Try
+                fstream = New FileStream(filename, FileMode.Open, FileAccess.Read)
 
                 Dim doc As New Agilix.Ink.Scribble.Document
                 doc.Load(fstream)
@@ -147,7 +147,7 @@ Partial Public Class frmScribble
             Catch ex As Exception
                 MessageBox.Show(Me, "Unable to open file: " & filename & "" & Chr(10) & "" & ex.Message, "Error opening file", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Finally
-                fstream.Dispose()
+                If fstream IsNot Nothing Then fstream.Dispose()
             End Try
         ElseIf System.IO.Path.GetExtension(filename) = ".tif" Then
             Me.Scribble1.Stationery = Agilix.Ink.Stationery.CreateStockStationeryWithTitle(Agilix.Ink.StationeryStockType.CollegeRule, 19050)
@@ -195,6 +195,8 @@ Partial Public Class frmScribble
                 rpg = New Agilix.Ink.Scribble.Renderer(Me.Scribble1.Document)
 
                 fPrintPhysicalRectangles.Clear()
+                ' The list is indexed by page, so the pages before FromPage hold Nothing.
+                fPrintPhysicalRectangles.AddRange(New Object(dlg.PrinterSettings.FromPage - 2) {})
                 Dim i As Integer = (dlg.PrinterSettings.FromPage - 1)
                 ' Printer page numbers are 1-based and i is 0-based; the Min stops at the last
                 ' page when ToPage is beyond the document.
@@ -305,6 +307,7 @@ Partial Public Class frmScribble
                             memStream.Dispose()
 
                         Next
+                        p.Dispose()
 
                     Case 4
                         ' import RichText
@@ -464,8 +467,11 @@ Partial Public Class frmScribble
         fstream = New FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         ' Imports onto page 0 of the current document, so that document must have at least one
         ' page.
-        Agilix.Ink.Converters.Image.ImportPage(Me.Scribble1.Document.Pages(0), fstream, Nothing)
-        fstream.Close()
+        Try
+            Agilix.Ink.Converters.Image.ImportPage(Me.Scribble1.Document.Pages(0), fstream, Nothing)
+        Finally
+            fstream.Close()
+        End Try
 
     End Sub
 

@@ -502,6 +502,7 @@ Partial Public Class frmScribble
                         ' The bitmap is encoded as BMP in memory so it can be handed to the
                         ' importer as a stream.
                         image.Save(memstream, System.Drawing.Imaging.ImageFormat.Bmp)
+                        image.Dispose()
                         ' Rewinds the stream after writing so the importer reads from the start.
                         memstream.Position = 0
 
@@ -517,6 +518,10 @@ Partial Public Class frmScribble
                 End Select
         End Select
 
+        ' Reattached once the clicked tool has been handled; removed first because the timer's
+        ' ChangeToolBarState may already have reattached it while a dialog was open.
+        RemoveHandler toolbar1.ToolClick, AddressOf toolbar1_ToolClick
+        AddHandler toolbar1.ToolClick, AddressOf toolbar1_ToolClick
 
     End Sub
 

@@ -53,6 +53,7 @@ Partial Public Class frmScribble
         r = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Agilix\Ink\Scribble")
 
         ScribbleToolbar1.FlagsData = CType(r.GetValue("Flags", ""), String)
+        r.Close()
         RefreshInfraToolBar()
         UpdateToolBarButtons()
         ' Cleared last, so the window starts unmodified whatever the setup steps above did.
@@ -112,6 +113,7 @@ Partial Public Class frmScribble
         r = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Agilix\Ink\Scribble")
         ' The layout is stored before the check, so it is kept even if the close is cancelled.
         r.SetValue("Flags", ScribbleToolbar1.FlagsData)
+        r.Close()
 
         If (Not (CheckSaved)) Then
             e.Cancel = True
