@@ -247,10 +247,7 @@ Public Class HandwritingArea
 				' check keeps TopString from being read on Nothing. With no recognizer the
 				' text is "".
 				If Me.Collector.Ink.Strokes.Count > 0 AndAlso Me.RecognizerAvailable Then
-					' The default recognizer found by the constructor.
-					Dim CurrentRecognizer = Me.Recognizer
-
-					Return Me.Recognize(CurrentRecognizer).TopString
+					Return Me.Recognize(Me.Recognizer).TopString
 				Else
 					Return ""
 				End If
@@ -266,9 +263,7 @@ Public Class HandwritingArea
 			Context.Strokes = Me.Collector.Ink.Strokes
 
 			Dim Status As RecognitionStatus
-			Dim Result = Context.Recognize(Status)
-
-			Return Result
+			Return Context.Recognize(Status)
 		Else
 			Return Nothing
 		End If

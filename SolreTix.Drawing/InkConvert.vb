@@ -76,8 +76,8 @@ Public Module InkConvert
         ' Division happens in Double before rounding: 10 pixels at 96 DPI give 10/96*2540 =
         ' 264.58, which rounds to 265. A DPI of zero yields infinity or NaN, and CInt then throws
         ' OverflowException.
-        retVal.X = CInt(CDbl(InkSpace.X) / CDbl(DPI.X) * CDbl(2540))
-        retVal.Y = CInt(CDbl(InkSpace.Y) / CDbl(DPI.Y) * CDbl(2540))
+        retVal.X = CInt(CDbl(InkSpace.X) / CDbl(DPI.X) * 2540)
+        retVal.Y = CInt(CDbl(InkSpace.Y) / CDbl(DPI.Y) * 2540)
         Return retVal
     End Function
 

@@ -29,13 +29,12 @@
         Get
             ' Linear search by reference (Is). Returns the first Noteboard bound to that exact
             ' Workspace object, or Nothing if no Noteboard is.
-            Dim Result As Noteboard
             For Entry As Integer = 0 To Count - 1
                 If Me(Entry).AssociateWithWorkspace Is Workspace Then
                     Return Me(Entry)
                 End If
             Next Entry
-            Return Result
+            Return Nothing
         End Get
     End Property
 #End Region

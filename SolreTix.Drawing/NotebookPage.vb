@@ -140,54 +140,54 @@ Public Class NotebookPage
     ''' </summary>
     Private Sub ReflowInk(ByVal G As Graphics)
         If Me.Collector.Ink.Strokes.Count > 10 Then
-            Dim D As New Divider(Me.Collector.Ink.Strokes)
-            Dim D2 As DivisionUnits = D.Divide().ResultByType(InkDivisionType.Paragraph)
-            For I As Integer = 0 To D2.Count - 1
-                D = New Divider(D2(I).Strokes)
-                Dim D3 As DivisionUnits = D.Divide().ResultByType(InkDivisionType.Line)
-                For I3 As Integer = 0 To D3.Count - 1
+            Dim InkDivider As New Divider(Me.Collector.Ink.Strokes)
+            Dim Paragraphs As DivisionUnits = InkDivider.Divide().ResultByType(InkDivisionType.Paragraph)
+            For ParagraphIndex As Integer = 0 To Paragraphs.Count - 1
+                InkDivider = New Divider(Paragraphs(ParagraphIndex).Strokes)
+                Dim Lines As DivisionUnits = InkDivider.Divide().ResultByType(InkDivisionType.Line)
+                For LineIndex As Integer = 0 To Lines.Count - 1
                     ' Bounding boxes are in ink space, so they are converted to pixels before
                     ' comparing with Width.
-                    Dim R3 As Rectangle = RectToPixel(G, D3(I3).Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
-                    If R3.Right > Me.Width Then
-                        D = New Divider(D3(I3).Strokes)
-                        Dim D4 As DivisionUnits = D.Divide().ResultByType(InkDivisionType.Segment)
+                    Dim LineBounds As Rectangle = RectToPixel(G, Lines(LineIndex).Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
+                    If LineBounds.Right > Me.Width Then
+                        InkDivider = New Divider(Lines(LineIndex).Strokes)
+                        Dim Segments As DivisionUnits = InkDivider.Divide().ResultByType(InkDivisionType.Segment)
                         Dim Strokes As Strokes = Nothing
                         Dim LineCount As Integer = 0
-                        For I4 As Integer = 0 To D4.Count - 1
-                            Dim R4 As Rectangle = RectToPixel(G, D4(I4).Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
-                            If R4.Right > Me.Width Then
+                        For SegmentIndex As Integer = 0 To Segments.Count - 1
+                            Dim SegmentBounds As Rectangle = RectToPixel(G, Segments(SegmentIndex).Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
+                            If SegmentBounds.Right > Me.Width Then
                                 If Strokes Is Nothing Then
-                                    Strokes = D4(I4).Strokes
+                                    Strokes = Segments(SegmentIndex).Strokes
                                 Else
-                                    Strokes.Add(D4(I4).Strokes)
+                                    Strokes.Add(Segments(SegmentIndex).Strokes)
                                 End If
                             End If
-                        Next I4
-                        Dim Rdel As Rectangle = RectToPixel(G, Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
-                        If I3 = D3.Count - 1 Then
+                        Next SegmentIndex
+                        Dim MovedBounds As Rectangle = RectToPixel(G, Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
+                        If LineIndex = Lines.Count - 1 Then
                             ' A zero-size rectangle only marks the target point: the current
                             ' line's left edge, 25 px below its bottom.
-                            Dim Rbuffer As New Rectangle(R3.Left, R3.Bottom + Me.LineSeperation, 0, 0)
-                            Dim movenext As New Point(Rbuffer.X - Rdel.X, Rbuffer.Y - Rdel.Y)
-                            Me.Collector.Renderer.PixelToInkSpace(G, movenext)
-                            Strokes.Move(movenext.X, movenext.Y)
+                            Dim Target As New Rectangle(LineBounds.Left, LineBounds.Bottom + Me.LineSeperation, 0, 0)
+                            Dim MoveBelow As New Point(Target.X - MovedBounds.X, Target.Y - MovedBounds.Y)
+                            Me.Collector.Renderer.PixelToInkSpace(G, MoveBelow)
+                            Strokes.Move(MoveBelow.X, MoveBelow.Y)
                         Else
-                            Dim R2 As Rectangle = RectToPixel(G, D3(I3 + 1).Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
-                            Dim AddLoc As New Point(R2.X - Rdel.X, R2.Y - Rdel.Y)
+                            Dim NextLineBounds As Rectangle = RectToPixel(G, Lines(LineIndex + 1).Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
+                            Dim MoveToNextLine As New Point(NextLineBounds.X - MovedBounds.X, NextLineBounds.Y - MovedBounds.Y)
                             ' The next line is pushed right by the moved width plus a 20 px gap
                             ' before the moved strokes take its old position. Moving 80 px of ink
                             ' shifts the next line by 100 px.
-                            Dim first As New Point(Rdel.Width + 20, 0)
-                            Me.Collector.Renderer.PixelToInkSpace(G, AddLoc)
-                            Me.Collector.Renderer.PixelToInkSpace(G, first)
-                            D3(I3 + 1).Strokes.Move(first.X, first.Y)
-                            Strokes.Move(AddLoc.X, AddLoc.Y)
-                            D3(I3 + 1).Strokes.Add(Strokes)
+                            Dim NextLineShift As New Point(MovedBounds.Width + 20, 0)
+                            Me.Collector.Renderer.PixelToInkSpace(G, MoveToNextLine)
+                            Me.Collector.Renderer.PixelToInkSpace(G, NextLineShift)
+                            Lines(LineIndex + 1).Strokes.Move(NextLineShift.X, NextLineShift.Y)
+                            Strokes.Move(MoveToNextLine.X, MoveToNextLine.Y)
+                            Lines(LineIndex + 1).Strokes.Add(Strokes)
                         End If
                     End If
-                Next I3
-            Next I
+                Next LineIndex
+            Next ParagraphIndex
 
         End If
     End Sub

@@ -216,7 +216,7 @@ Public NotInheritable Class Project
         Dim p As PropertyItem = Bm.PropertyItems(0)
         With p
             .Id = ID
-            .Type = 9
+            .Type = TIFFParser.IFDTypes.SLong
             .Len = Value.Length
             .Value = Value
         End With
@@ -281,7 +281,6 @@ Public NotInheritable Class Project
 
     Public Sub Open(ByVal Data As Byte(), ByVal Addons As Addons)
         Dim FromStream As New MemoryStream(Data)
-        Dim DataString As String = ASCIIEncoding.ASCII.GetString(Data)
         Open(FromStream, Addons)
     End Sub
 
@@ -305,12 +304,11 @@ Public NotInheritable Class Project
         Dim Buffer As New MemoryStream(ProjectData)
 
         Dim Formatter As New BinaryFormatter
-        Dim sbm As New OpenProjectSerializationBinder(Addons)
 
         Dim P As Project
         With Formatter
             .Context = New StreamingContext(StreamingContextStates.File, Me)
-            .Binder = sbm
+            .Binder = New OpenProjectSerializationBinder(Addons)
             P = DirectCast(Formatter.Deserialize(Buffer), Project)
         End With
 

@@ -4,7 +4,7 @@ Public Class ScreenCapturer
     Private Declare Function GetWindowDC Lib "user32" Alias "GetWindowDC" (ByVal hwnd As IntPtr) As IntPtr
     Private Declare Function ReleaseDC Lib "user32" Alias "ReleaseDC" (ByVal hwnd As IntPtr, ByVal hdc As IntPtr) As Integer
     Private Declare Function GetWindowRect Lib "user32" (ByVal hwnd As IntPtr, ByRef lpRect As RECT) As IntPtr
-    Private Declare Function GetActiveWindow Lib "user32" Alias "GetForegroundWindow" () As IntPtr
+    Private Declare Function GetForegroundWindow Lib "user32" Alias "GetForegroundWindow" () As IntPtr
     Private Const SRCCOPY = &HCC0020
     Private Structure RECT
         Public Left As Integer
@@ -40,7 +40,7 @@ Public Class ScreenCapturer
         Dim hDest As IntPtr = IGr.GetHdc
         ' Source coordinates are the screen's desktop bounds, so a secondary monitor is read from
         ' its own offset.
-        Dim a As Integer = BitBlt(hDest, 0, 0, B.Width, B.Height, hDesk, ActiveScreen.Bounds.X, ActiveScreen.Bounds.Y, SRCCOPY)
+        BitBlt(hDest, 0, 0, B.Width, B.Height, hDesk, ActiveScreen.Bounds.X, ActiveScreen.Bounds.Y, SRCCOPY)
         ' The device context must be released before the bitmap is used again through GDI+.
         IGr.ReleaseHdc(hDest)
         IGr.Dispose()
@@ -48,7 +48,7 @@ Public Class ScreenCapturer
         Return B
     End Function
     Public Function CaptureActiveWindow() As Bitmap
-        Dim Window As IntPtr = GetActiveWindow()
+        Dim Window As IntPtr = GetForegroundWindow()
         Dim ActiveScreen As Screen = Screen.FromHandle(Window)
         Dim ImageSource As Bitmap = CaptureScreen(ActiveScreen)
         Dim r As New RECT

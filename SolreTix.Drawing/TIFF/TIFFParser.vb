@@ -258,7 +258,7 @@ Public Class TIFFParser
                 If ValueOffset = -1 Then
                     ' Placeholder offset until WriteValue appends the value and patches this
                     ' field.
-                    w.Write(Convert.ToInt32(0))
+                    w.Write(0)
                 Else
                     w.Write(ValueOffset)
                 End If
@@ -356,18 +356,18 @@ Public Class TIFFParser
                 ' Entries follow the 2-byte count at 12 bytes each, so for an IFD at 8, entry 2
                 ' starts at 8 + 2 + 24 = 34. The position is set explicitly because reading an
                 ' out-of-line value moves the stream.
-                Stream.Position = IFDOffset + 2 + (x * 12)
+                Stream.Position = IFDOffset + 2 + (x * DirectoryEntry.FieldSize)
                 de(x) = DirectoryEntry.FromStream(Stream)
             Next
 
             'Read next IFD
-            Stream.Position = IFDOffset + 2 + (fields * 12)
+            Stream.Position = IFDOffset + 2 + (fields * DirectoryEntry.FieldSize)
             Dim nextIFD As Integer
             ' An IFD that ends exactly at the end of the stream gets a zero next offset written,
             ' so the chain ends there.
             If Stream.Position = Stream.Length Then
                 Dim w As New IO.BinaryWriter(Stream)
-                w.Write(Convert.ToInt32(0))
+                w.Write(0)
                 nextIFD = 0
             Else
                 nextIFD = r.ReadInt32
@@ -422,7 +422,7 @@ Public Class TIFFParser
         Public ReadOnly Property FieldSize() As Integer
             Get
                 ' Two bytes for the count plus 12 per entry, so 2 entries take 26 bytes.
-                Return 2 + (DirectoryEntryCount * 12)
+                Return 2 + (DirectoryEntryCount * DirectoryEntry.FieldSize)
             End Get
         End Property
 

@@ -34,16 +34,16 @@ Public Class TIFFSplicer
     ''' <remarks></remarks>
     Public Sub SpliceData(ByVal spliceData() As Byte, ByVal id As Short)
         'Create a directory entry with a pointer to the specified Splice Data
-        Dim spliceDataLength As New SolreTix.Drawing.TIFF.TIFFParser.DirectoryEntry(254, TIFF.TIFFParser.IFDTypes.Long, BitConverter.GetBytes(Convert.ToInt32(1)), 1)
+        Dim spliceDataLength As New DirectoryEntry(254, IFDTypes.Long, BitConverter.GetBytes(1), 1)
         ' spliceData of 4 bytes or fewer is stored inline in the entry, and WriteValue then writes
         ' nothing.
-        Dim spliceDataEntry As New SolreTix.Drawing.TIFF.TIFFParser.DirectoryEntry(id, TIFF.TIFFParser.IFDTypes.Undefined, spliceData)
+        Dim spliceDataEntry As New DirectoryEntry(id, IFDTypes.Undefined, spliceData)
         'Create a new IFD enry containing only out directory entry
-        Dim newIFD As New TIFF.TIFFParser.IFDEntry(New TIFFParser.DirectoryEntry() {spliceDataLength, spliceDataEntry})
+        Dim newIFD As New IFDEntry(New DirectoryEntry() {spliceDataLength, spliceDataEntry})
         'Get the last IFDEntry
-        Dim IFDs() As SolreTix.Drawing.TIFF.TIFFParser.IFDEntry = ReadIFDEntries()
+        Dim IFDs() As IFDEntry = ReadIFDEntries()
         ' ReadIFDEntries always returns at least one IFD, so this element exists.
-        Dim lastIFD As SolreTix.Drawing.TIFF.TIFFParser.IFDEntry = _
+        Dim lastIFD As IFDEntry = _
             IFDs(IFDs.GetUpperBound(0))
         'Write our populated IFD somewhere into the stream
         newIFD.Write(Data.BaseStream)
