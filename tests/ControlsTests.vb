@@ -6,11 +6,11 @@ Imports System.Linq
 Imports System.Reflection
 Imports SolreTix.Drawing
 
-''' <summary>The library's controls and dialogs (issue 5), driven as a caller and a user would.</summary>
+''' <summary>The library's controls and dialogs, driven as a caller and a user would.</summary>
 Public Class ControlsTests
 
     <Fact>
-    Public Sub L6_SurfaceFitsScalesAndPaintsTheSelectedWorkspace()
+    Public Sub SurfaceFitsScalesAndPaintsTheSelectedWorkspace()
         Using form As New Form()
             Dim panel As New Panel With {.Size = New Size(800, 300)}
             Dim canvas As New Surface()
@@ -47,7 +47,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub L7_WorkspaceBrowserLaysOutTitlesSelectsAndDropsRemovedWorkspaces()
+    Public Sub WorkspaceBrowserLaysOutTitlesSelectsAndDropsRemovedWorkspaces()
         Dim artist As New Artist()
         For i As Integer = 1 To 3
             artist.AddWorkspace()
@@ -102,7 +102,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub L8_SaveACopyWritesTheCurrentWorkspaceAsATiffInTheChosenFolder()
+    Public Sub SaveACopyWritesTheCurrentWorkspaceAsATiffInTheChosenFolder()
         Dim artist As New Artist()
         artist.AddWorkspace()
         artist.AddWorkspace()
@@ -132,7 +132,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub L8_SaveACopyWithNothingCheckedNoticesAndStaysThenWritesSeparateFiles()
+    Public Sub SaveACopyWithNothingCheckedNoticesAndStaysThenWritesSeparateFiles()
         Dim artist As New Artist()
         artist.AddWorkspace()
         artist.AddWorkspace()
@@ -161,7 +161,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub L9_PrintShowsTheOptionsPreviewsAgainAndReachesThePrinter()
+    Public Sub PrintShowsTheOptionsPreviewsAgainAndReachesThePrinter()
         ' No printer is installed here: the list is empty, Mono's preview shows "No printers are
         ' installed." where the page would be, and Print stops at the device (InvalidPrinterException).
         Dim artist As New Artist()
@@ -192,7 +192,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub L10_ScreenCaptureCancelsOrCountsDownToTheCaptureAndSelectsByDragging()
+    Public Sub ScreenCaptureCancelsOrCountsDownToTheCaptureAndSelectsByDragging()
         ' The owner stays unshown: with no window manager under Xvfb a shown window cannot be minimised.
         Using owner As New Form()
             Dim capturer As New ScreenCapturer With {.DelayTime = 0}
@@ -230,7 +230,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub L11_NoticesShowTitleAndBodyAndTheExceptionsBuildTheirTexts()
+    Public Sub NoticesShowTitleAndBodyAndTheExceptionsBuildTheirTexts()
         Dim seen As New List(Of String)
         Dim answer As Action(Of Form) = Sub(f)
                                             seen.Add(f.Controls("labelTitle").Text & "|" & f.Controls("textInfo").Text & "|" & f.Controls("buttonOK").Text)
@@ -252,7 +252,7 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub L15_SmoothLabelPictureEffectAndPDFBrowserDraw()
+    Public Sub SmoothLabelPictureEffectAndPDFBrowserDraw()
         Dim red As New Bitmap(16, 16)
         Graphics.FromImage(red).Clear(Color.Red)
         Using form As New Form With {.ClientSize = New Size(500, 400)}

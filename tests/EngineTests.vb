@@ -119,9 +119,8 @@ Public Class EngineTests
         Return Path.Combine(Folder, Name)
     End Function
 
-    ' L1 (and the noteboard of L4)
     <Fact>
-    Public Sub L1_WorkspacesThroughTheArtist()
+    Public Sub WorkspacesThroughTheArtist()
         Dim A As New Artist()
         For i As Integer = 1 To 3 : A.AddWorkspace() : Next
         Dim W As Workspace() = CType(A.Project.Workspaces.ToArray(GetType(Workspace)), Workspace())
@@ -161,9 +160,8 @@ Public Class EngineTests
         Assert.Same(W(0), A.Project.SelectedWorkspace)
     End Sub
 
-    ' L2
     <Fact>
-    Public Sub L2_SaveProjectThenOpenItOnAnotherArtist()
+    Public Sub SaveProjectThenOpenItOnAnotherArtist()
         Dim A As New Artist()
         A.Project.Name = "Sketch"
         A.AddWorkspace() : A.AddWorkspace()
@@ -211,7 +209,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub L2_OpenRefusesWhatIsNotAProjectOrLacksItsAddon()
+    Public Sub OpenRefusesWhatIsNotAProjectOrLacksItsAddon()
         Dim A As New Artist()
         Dim Plain As New MemoryStream
         Using B As New Bitmap(4, 4)
@@ -231,9 +229,8 @@ Public Class EngineTests
         Assert.Contains("'Testz, Version=", Missing.Info)
     End Sub
 
-    ' L3
     <Fact>
-    Public Sub L3_DrawPaintsBackgroundThenLayers()
+    Public Sub DrawPaintsBackgroundThenLayers()
         Dim A As New Artist()
         A.AddWorkspace()
         Dim W As Workspace = A.Project.Workspaces(0)
@@ -274,7 +271,7 @@ Public Class EngineTests
     End Sub
 
     <Fact>
-    Public Sub L3_ScalesHitsAndSelection()
+    Public Sub ScalesHitsAndSelection()
         Dim A As New Artist()
         A.AddWorkspace()
         Dim W As Workspace = A.Project.Workspaces(0)
@@ -303,9 +300,8 @@ Public Class EngineTests
         Assert.False(W.AnythingSelected)
     End Sub
 
-    ' L5
     <Fact>
-    Public Sub L5_LoadToolsFromAnAddonFolder()
+    Public Sub LoadToolsFromAnAddonFolder()
         Dim Folder As String = Path.GetDirectoryName(TempFile("x"))
         IO.File.Copy(GetType(EngineTests).Assembly.Location, Path.Combine(Folder, "EngineAddon.dll"))
         Dim S As New Surface()
@@ -330,9 +326,8 @@ Public Class EngineTests
         Assert.Same(Cursors.Cross, S.Cursor)
     End Sub
 
-    ' L16
     <Fact>
-    Public Sub L16_InkConvertAndRoundedRectangle()
+    Public Sub InkConvertAndRoundedRectangle()
         Assert.Equal(New Point(38, 96), InkConvert.InkSpaceToPixel(New Point(1000, 2540)))
         Assert.Equal(New Point(76, 96), InkConvert.InkSpaceToPixel(New Point(1000, 2540), New Point(192, 96)))
         Assert.Equal(New Rectangle(38, 0, 96, 38), InkConvert.InkSpaceToPixel(New Rectangle(1000, 0, 2540, 1000)))

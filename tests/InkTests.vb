@@ -43,9 +43,8 @@ Public Class InkTests
         End Using
     End Function
 
-    ' L6
     <Fact>
-    Public Sub L6_MouseOnSurfaceRaisesProjectMouseEventsWhereTheMouseWas()
+    Public Sub MouseOnSurfaceRaisesProjectMouseEventsWhereTheMouseWas()
         Dim S As New Surface With {.Bounds = New Rectangle(0, 0, 300, 200)}
         Dim Seen As New List(Of String)
         AddHandler S.Project.MouseDown, Sub(e) Seen.Add("Down " & e.Button.ToString() & " " & e.Location.ToString())
@@ -62,9 +61,8 @@ Public Class InkTests
                       "Down Left {X=40,Y=40}", "Click", "Up Left {X=40,Y=40}"}, Seen)
     End Sub
 
-    ' L12
     <Fact>
-    Public Sub L12_PenStrokeLeavesInkOnlyInputHoldingTheInk()
+    Public Sub PenStrokeLeavesInkOnlyInputHoldingTheInk()
         Dim Area As New HandwritingArea With {.Bounds = New Rectangle(0, 0, 200, 60)}
         Using Host(400, Area)
             Area.Mode = HandwritingArea.HandwritingModes.Pen
@@ -79,9 +77,9 @@ Public Class InkTests
         End Using
     End Sub
 
-    ' L12: the widening rule, near the right edge and only while the parent has room.
+    ' the widening rule, near the right edge and only while the parent has room.
     <Fact>
-    Public Sub L12_StrokeNearTheRightEdgeWidensWhileTheParentHasRoom()
+    Public Sub StrokeNearTheRightEdgeWidensWhileTheParentHasRoom()
         Dim Area As New HandwritingArea With {.Bounds = New Rectangle(10, 0, 200, 60)}
         Using Host(300, Area)
             Area.Mode = HandwritingArea.HandwritingModes.Pen
@@ -98,9 +96,8 @@ Public Class InkTests
         End Using
     End Sub
 
-    ' L12
     <Fact>
-    Public Sub L12_EraserRemovesTheStrokeUnderIt()
+    Public Sub EraserRemovesTheStrokeUnderIt()
         Dim Area As New HandwritingArea With {.Bounds = New Rectangle(0, 0, 200, 80)}
         Using Host(400, Area)
             Area.Mode = HandwritingArea.HandwritingModes.Pen
@@ -118,9 +115,9 @@ Public Class InkTests
         End Using
     End Sub
 
-    ' L12: Text mode takes typed text; an ink input brings back Pen mode showing its ink, a text input Text mode showing its text.
+    ' Text mode takes typed text; an ink input brings back Pen mode showing its ink, a text input Text mode showing its text.
     <Fact>
-    Public Sub L12_TextModeThenAnInkInputShowsTheInkInPenMode()
+    Public Sub TextModeThenAnInkInputShowsTheInkInPenMode()
         Dim Area As New HandwritingArea With {.Bounds = New Rectangle(0, 0, 200, 60), .FillColor = Color.White}
         Dim Source As New HandwritingArea With {.Bounds = New Rectangle(0, 100, 200, 60)}
         Using Host(400, Area, Source)
@@ -148,9 +145,8 @@ Public Class InkTests
         End Using
     End Sub
 
-    ' L14
     <Fact>
-    Public Sub L14_NotebookPageCollectsIntoItsNotepageInEachMode()
+    Public Sub NotebookPageCollectsIntoItsNotepageInEachMode()
         Dim Page As New NotebookPage With {.Bounds = New Rectangle(0, 0, 300, 150)}
         Dim Note As New Notepage
         Using Host(400, Page)
@@ -177,9 +173,9 @@ Public Class InkTests
         End Using
     End Sub
 
-    ' L14: with no recogniser, new ink is dim gray only on a page that has recognized text.
+    ' with no recogniser, new ink is dim gray only on a page that has recognized text.
     <Fact>
-    Public Sub L14_InkOnAPageWithRecognizedTextIsDimGray()
+    Public Sub InkOnAPageWithRecognizedTextIsDimGray()
         Dim Page As New NotebookPage With {.Bounds = New Rectangle(0, 0, 300, 150), .BackColor = Color.White}
         Using Host(400, Page)
             Page.Notepage = New Notepage
@@ -192,9 +188,8 @@ Public Class InkTests
         End Using
     End Sub
 
-    ' L4
     <Fact>
-    Public Sub L4_NotepagesAndTheirInputsSurviveTheProjectFile()
+    Public Sub NotepagesAndTheirInputsSurviveTheProjectFile()
         Dim A As New Artist()
         A.AddWorkspace()
         Dim Board As Noteboard = A.Project.Notebook.Noteboards(A.Project.Workspaces(0))

@@ -3,11 +3,11 @@ Imports System.Reflection
 Imports System.Threading
 Imports SolreTix.Drawing
 
-''' <summary>The library's jobs that rest on the control suite (issue 4), driven as a caller and a user would.</summary>
+''' <summary>The library's jobs that rest on the control suite, driven as a caller and a user would.</summary>
 Public Class SuiteTests
 
     <Fact>
-    Public Sub L8_SaveACopyDialogListsTheFormatsLetsTheMultipageOptionFollowAndFoldsTheFormatBox()
+    Public Sub SaveACopyDialogListsTheFormatsLetsTheMultipageOptionFollowAndFoldsTheFormatBox()
         Dim artist As New Artist()
         artist.AddWorkspace()
         artist.AddWorkspace()
@@ -48,7 +48,7 @@ Public Class SuiteTests
     End Sub
 
     <Fact>
-    Public Sub L11_CoolMessageBoxShowsOnlyCaptionedButtonsAtTheRightGrowsToTheBodyAndReturnsTheClick()
+    Public Sub CoolMessageBoxShowsOnlyCaptionedButtonsAtTheRightGrowsToTheBodyAndReturnsTheClick()
         Dim seen As New List(Of String)
         Dim growth As New List(Of Integer)
         Dim answer As Func(Of String, Action(Of Form)) =
@@ -80,7 +80,7 @@ Public Class SuiteTests
     End Sub
 
     <Fact>
-    Public Sub L13_HandwritingDropdownPaintsItsHeaderSelectsIconsTogglesAndStopsItsFader()
+    Public Sub HandwritingDropdownPaintsItsHeaderSelectsIconsTogglesAndStopsItsFader()
         Using form As New Form With {.ClientSize = New Size(300, 200)}
             Dim dropdown As New HandwritingDropdown With {.Size = New Size(200, 120), .Text = "Handwriting", .FillColor = Color.White, _
                                                           .DrawingIconSelectionColor = Color.Blue, .ShowStandardDrawingIcons = True}
