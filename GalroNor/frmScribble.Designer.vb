@@ -4,7 +4,7 @@ Imports System.Drawing.Imaging
 Imports System.Drawing.Printing
 Imports Microsoft.Ink
 Imports Infragistics.Win.UltraWinToolbars
-Imports GalroNor.Drawing
+Imports SolreTix.Drawing
 Imports Agilix.Ink.Scribble
 Imports System.ComponentModel
 Imports Xheo.Licensing

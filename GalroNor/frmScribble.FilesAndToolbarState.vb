@@ -176,7 +176,7 @@ Partial Public Class frmScribble
 
             If dlg.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
 
-                Dim rpg As Agilix.Ink.Scribble.Renderer
+                Dim pageRenderer As Agilix.Ink.Scribble.Renderer
 
                 ' PaperSize is in hundredths of an inch and PrinterResolution in dots per inch, so
                 ' the area leaves a quarter inch on the left, right and top and half an inch at
@@ -192,7 +192,7 @@ Partial Public Class frmScribble
                 Dim printHimetricWidth As Integer = CInt(printRect.Width * 2540 / printResolution.X)
                 Dim printHimetricHeight As Integer = CInt(printRect.Height * 2540 / printResolution.Y)
 
-                rpg = New Agilix.Ink.Scribble.Renderer(Me.Scribble1.Document)
+                pageRenderer = New Agilix.Ink.Scribble.Renderer(Me.Scribble1.Document)
 
                 fPrintPhysicalRectangles.Clear()
                 ' The list is indexed by page, so the pages before FromPage hold Nothing.
@@ -200,8 +200,7 @@ Partial Public Class frmScribble
                 Dim i As Integer = (dlg.PrinterSettings.FromPage - 1)
                 ' Printer page numbers are 1-based and i is 0-based; the Min stops at the last
                 ' page when ToPage is beyond the document.
-                Do While ((i _
-                   < (Math.Min(Me.Scribble1.Document.Pages.Count, dlg.PrinterSettings.ToPage))))
+                Do While i < Math.Min(Me.Scribble1.Document.Pages.Count, dlg.PrinterSettings.ToPage)
                     Dim printRectangleWithMargins As Rectangle
 
                     ' center page if it has a fixed width
@@ -225,11 +224,10 @@ Partial Public Class frmScribble
                     printRectangleWithMargins.Inflate(-marginX, -marginY)
 
                     ' Back to himetric for the renderer: 4800 - 900 = 3900 dots is 16510 wide.
-                    Dim getPhysicalParam As Size = New Size(CInt(printRectangleWithMargins.Width * 2540 / printResolution.X), CInt(printRectangleWithMargins.Height * 2540 / printResolution.Y))
+                    Dim physicalPageSize As Size = New Size(CInt(printRectangleWithMargins.Width * 2540 / printResolution.X), CInt(printRectangleWithMargins.Height * 2540 / printResolution.Y))
 
-                    fPrintPhysicalRectangles.Insert(i, rpg.GetPhysicalPages(i, getPhysicalParam, getPhysicalParam))
-                    ' Advances i to the next page.
-                    Math.Min(System.Threading.Interlocked.Increment(i), (i - 1))
+                    fPrintPhysicalRectangles.Insert(i, pageRenderer.GetPhysicalPages(i, physicalPageSize, physicalPageSize))
+                    i += 1
                 Loop
 
                 ' Nothing is printed when no page fell in the range.
@@ -409,36 +407,36 @@ Partial Public Class frmScribble
         toolbar1.Tools("Paste").SharedProps.Enabled = Me.Scribble1.Scribble.CanPaste()
         toolbar1.Tools("Cut").SharedProps.Enabled = Me.Scribble1.Scribble.CanCut()
         toolbar1.Tools("Delete").SharedProps.Enabled = Me.Scribble1.Scribble.CanDelete()
-        Dim Command1 As Agilix.Ink.FormatCommand
-        Command1 = New Agilix.Ink.FormatCommand
-        Me.Scribble1.GetCommandStatus(Command1)
+        Dim formatStatus As Agilix.Ink.FormatCommand
+        formatStatus = New Agilix.Ink.FormatCommand
+        Me.Scribble1.GetCommandStatus(formatStatus)
 
-        CType(toolbar1.Tools("Bold"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = Command1.State.Bold
-        CType(toolbar1.Tools("Italic"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = Command1.State.Italic
-        CType(toolbar1.Tools("Underline"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = Command1.State.Underline
+        CType(toolbar1.Tools("Bold"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = formatStatus.State.Bold
+        CType(toolbar1.Tools("Italic"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = formatStatus.State.Italic
+        CType(toolbar1.Tools("Underline"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = formatStatus.State.Underline
         ' Only the matching alignment button is set; the others are not unchecked here.
-        If (Command1.State.Alignment = Agilix.Ink.Alignment.LeftJustified) Then
+        If (formatStatus.State.Alignment = Agilix.Ink.Alignment.LeftJustified) Then
             CType(toolbar1.Tools("Left"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = True
         End If
-        If (Command1.State.Alignment = Agilix.Ink.Alignment.RightJustified) Then
+        If (formatStatus.State.Alignment = Agilix.Ink.Alignment.RightJustified) Then
             CType(toolbar1.Tools("Right"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = True
         End If
-        If (Command1.State.Alignment = Agilix.Ink.Alignment.Centered) Then
+        If (formatStatus.State.Alignment = Agilix.Ink.Alignment.Centered) Then
             CType(toolbar1.Tools("Center"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = True
         End If
         ' When the list format is neither bullet nor numbered, both list buttons keep their
         ' previous state.
-        If (Command1.State.ListFormat = Agilix.Ink.ListFormat.Bullet) Then
+        If (formatStatus.State.ListFormat = Agilix.Ink.ListFormat.Bullet) Then
             CType(toolbar1.Tools("Bullets"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = True
             CType(toolbar1.Tools("NumberList"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = False
         End If
-        If (Command1.State.ListFormat = Agilix.Ink.ListFormat.Numbered) Then
+        If (formatStatus.State.ListFormat = Agilix.Ink.ListFormat.Numbered) Then
             CType(toolbar1.Tools("Bullets"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = False
             CType(toolbar1.Tools("NumberList"), Infragistics.Win.UltraWinToolbars.StateButtonTool).Checked = True
 
         End If
-        CType(toolbar1.Tools("Fontname"), Infragistics.Win.UltraWinToolbars.FontListTool).Value = Command1.State.FontName
-        CType(toolbar1.Tools("FoneSize"), Infragistics.Win.UltraWinToolbars.ComboBoxTool).Value = Command1.State.FontSize
+        CType(toolbar1.Tools("Fontname"), Infragistics.Win.UltraWinToolbars.FontListTool).Value = formatStatus.State.FontName
+        CType(toolbar1.Tools("FoneSize"), Infragistics.Win.UltraWinToolbars.ComboBoxTool).Value = formatStatus.State.FontSize
         AddHandler toolbar1.ToolClick, AddressOf Me.toolbar1_ToolClick
         AddHandler toolbar1.ToolValueChanged, AddressOf Me.toolbar1_ToolValueChanged
 

@@ -1,7 +1,7 @@
 Public Class GalroNorStartTests
 
     <Fact>
-    Public Sub G0_StartingAsSubMainDoesEndsInTheLicenceRefusal()
+    Public Sub StartingAsSubMainEndsInTheLicenceRefusal()
         Dim shown As String = Nothing
         Modal.Answer(Sub(box)
                          shown = Modal.MessageText(box)

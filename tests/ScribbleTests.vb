@@ -6,7 +6,7 @@ Imports Agilix.Ink.Scribble
 Imports Infragistics.Win.UltraWinToolbars
 Imports Microsoft.Win32
 
-''' <summary>GalroNor's jobs (issue 6), behind the licence check, through frmScribble's own handlers.</summary>
+''' <summary>GalroNor's jobs, behind the licence check, through frmScribble's own handlers.</summary>
 Public Class ScribbleTests
 
     ''' <summary>
@@ -130,7 +130,7 @@ Public Class ScribbleTests
     End Function
 
     <Fact>
-    Public Sub G1_LoadSetsTitleColoursPaperZoomRegistryFlagsAndImages_AndOpensANamedFile()
+    Public Sub LoadSetsTitleColoursPaperZoomRegistryFlagsAndImages_AndOpensANamedFile()
         Dim folder As String = NewFolder()
         Using s As New Scribble("1:Urgent;4:Call%20back")
             ' Under the test host Command() holds the host's own arguments, which name no note.
@@ -167,7 +167,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G2_NewGivesOneLetterPage()
+    Public Sub NewGivesOneLetterPage()
         Using s As New Scribble()
             Dim old As Document = s.Editor.Document
             s.Click("new")
@@ -177,7 +177,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G3_OpenReadsANoteOrATiff_AndKeepsTheNoteOnABadFile()
+    Public Sub OpenReadsANoteOrATiff_AndKeepsTheNoteOnABadFile()
         Dim folder As String = NewFolder()
         Using s As New Scribble()
             Scribble.PickFile(SavedNote(Path.Combine(folder, "chart.mgln"), "a", "b"))
@@ -209,7 +209,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G4_SaveAndSaveAsWriteTheNoteAndClearModified()
+    Public Sub SaveAndSaveAsWriteTheNoteAndClearModified()
         Dim folder As String = NewFolder()
         Using s As New Scribble()
             s.Editor.Document.Pages(0).Text = "first"
@@ -240,7 +240,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G5_ImportReadsTextRichTextImageAndInk_AndShowsTheJournalError()
+    Public Sub ImportReadsTextRichTextImageAndInk_AndShowsTheJournalError()
         Dim folder As String = NewFolder()
         File.WriteAllText(Path.Combine(folder, "n.txt"), "plain words")
         Using box As New RichTextBox With {.Text = "rich words"}
@@ -289,7 +289,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G6_ExportWritesInkMhtmlPngRichTextAndText()
+    Public Sub ExportWritesInkMhtmlPngRichTextAndText()
         Dim folder As String = NewFolder()
         Using s As New Scribble()
             Dim page As Page = s.Editor.Document.Pages(0)
@@ -321,7 +321,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G7_PrintOffersEveryPageAndReportsThatNoPrinterIsInstalled()
+    Public Sub PrintOffersEveryPageAndReportsThatNoPrinterIsInstalled()
         ' Print Preview is not driven: with no printer Mono's preview controller throws while the
         ' preview paints and the dialog never returns, before the page handler's GetDeviceCaps.
         Using s As New Scribble()
@@ -345,7 +345,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G8_ScreenCaptureCancelledAddsNoPage()
+    Public Sub ScreenCaptureCancelledAddsNoPage()
         ' Capture! minimises the form, counts down and then calls gdi32/user32, which cannot run here.
         Using s As New Scribble()
             Dim asked As Form = Nothing
@@ -360,7 +360,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G9_ExitAsksToSaveUnsavedChangesAndKeepsTheFlagsInTheRegistry()
+    Public Sub ExitAsksToSaveUnsavedChangesAndKeepsTheFlagsInTheRegistry()
         Using s As New Scribble("2:Later")
             CType(s("ScribbleToolbar1"), ScribbleToolbar).Flags.Add(New Flag("Kept", 3))
             s.Editor.Document.Pages(0).Text = "unsaved"
@@ -380,7 +380,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G10_PensHighlightersErasersLassoAndMouseSetTheMode_AndAGroupRecallsItsLastTool()
+    Public Sub PensHighlightersErasersLassoAndMouseSetTheMode_AndAGroupRecallsItsLastTool()
         Using s As New Scribble()
             For Each pen As KeyValuePair(Of String, Integer) In New Dictionary(Of String, Integer) From {{"Fine", 50}, {"Medium", 250}, {"Marker (2mm)", 500}}
                 s.Click(pen.Key)
@@ -431,7 +431,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G20_ADragWritesWithThePenOrHighlighter_ErasesWholeStrokesOrCutsThem_AndLassoThenDeleteRemovesTheEnclosed()
+    Public Sub ADragWritesWithThePenOrHighlighter_ErasesWholeStrokesOrCutsThem_AndLassoThenDeleteRemovesTheEnclosed()
         Using s As New Scribble()
             s.Editor.Refresh()
             Dim red As Color = Color.FromArgb(255, 1, 1)
@@ -471,7 +471,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G11_AColourRecoloursThePenInPenModeElseTheHighlighter_AndCustomTakesTheDialogsColour()
+    Public Sub AColourRecoloursThePenInPenModeElseTheHighlighter_AndCustomTakesTheDialogsColour()
         Using s As New Scribble()
             Dim red As Color = Color.FromArgb(255, 1, 1)
             s.Click("Fine")
@@ -496,7 +496,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G12_EditCommandsActOnTheEditor()
+    Public Sub EditCommandsActOnTheEditor()
         Dim folder As String = NewFolder()
         Using s As New Scribble()
             Dim pages As PageCollection = s.Editor.Document.Pages
@@ -547,7 +547,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G13_DefineFlagsRebuildsTheFlagsToolbar_AndAFlagButtonMarksThePage()
+    Public Sub DefineFlagsRebuildsTheFlagsToolbar_AndAFlagButtonMarksThePage()
         Using s As New Scribble()
             Modal.Answer(Sub(d)
                              Modal.ClickButton(d, "Add")
@@ -567,7 +567,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G14_ShapesBecomeTheInsertModeInTheCurrentColour_AndArrowHasAnArrowhead()
+    Public Sub ShapesBecomeTheInsertModeInTheCurrentColour_AndArrowHasAnArrowhead()
         Using s As New Scribble()
             Dim green As Color = Color.FromArgb(0, 128, 0)
             Scribble.PickColor(green)
@@ -588,7 +588,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G15_PapersSetTheStationery()
+    Public Sub PapersSetTheStationery()
         Using s As New Scribble()
             Dim papers As New Dictionary(Of String, StationeryStockType) From {{"Blank", StationeryStockType.Blank}, {"Narrow", StationeryStockType.Narrow}, {"College", StationeryStockType.College}, {"Wide", StationeryStockType.Wide}, {"Small grid", StationeryStockType.SmallHorizontalHiddenMarginGridLines}, {"Grid", StationeryStockType.HorizontalHiddenMarginGridLines}}
             For Each paper As KeyValuePair(Of String, StationeryStockType) In papers
@@ -599,7 +599,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G16_FormatButtonsToggleAndSet_AndFontNameSizeAndColourApply()
+    Public Sub FormatButtonsToggleAndSet_AndFontNameSizeAndColourApply()
         Using s As New Scribble()
             Dim format As FormatState = s.Editor.Document.Format
             Dim read As New Dictionary(Of String, Func(Of Boolean)) From {{"Bold", Function() format.Bold}, {"Italic", Function() format.Italic}, {"Underline", Function() format.Underline}}
@@ -636,7 +636,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G17_ZoomInAndOutStepTheDropDownAndSetTheZoom()
+    Public Sub ZoomInAndOutStepTheDropDownAndSetTheZoom()
         Using s As New Scribble()
             Dim zoom As ComboBoxTool = CType(s.Bars.Tools("ZoomDropDown"), ComboBoxTool)
             ' Quick clicks, with no timer tick between them, each count.
@@ -652,7 +652,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G18_AboutOpensTheAboutBox()
+    Public Sub AboutOpensTheAboutBox()
         Using s As New Scribble()
             Dim shown As Form = Nothing
             Modal.Answer(Sub(about)
@@ -665,7 +665,7 @@ Public Class ScribbleTests
     End Sub
 
     <Fact>
-    Public Sub G19_TheTimerRefreshesEnabledAndCheckedStates()
+    Public Sub TheTimerRefreshesEnabledAndCheckedStates()
         Using s As New Scribble()
             Dim copy As ToolBase = s.Bars.Tools("Copy")
             Assert.False(copy.SharedProps.Enabled)
