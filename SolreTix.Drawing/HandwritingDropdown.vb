@@ -168,10 +168,9 @@ Public Class HandwritingDropdown
         End Get
     End Property
     Private Sub RenderBorder(ByVal G As Graphics, ByVal Rect As Rectangle)
-        Dim R As New Rectangle(Rect.X, Rect.Y, Rect.Width, Rect.Height)
 
         ' Alpha is 255 × CurrentOpacity, so the fill ranges from roughly 30% to 70% opaque.
-        Using P As GraphicsPath = DrawingEffects.CreateRoundedRectangle(R, 4), Fill As New SolidBrush(Color.FromArgb(255 * Me.CurrentOpacity, Me.FillColor))
+        Using P As GraphicsPath = DrawingEffects.CreateRoundedRectangle(Rect, 4), Fill As New SolidBrush(Color.FromArgb(255 * Me.CurrentOpacity, Me.FillColor))
             G.FillPath(Fill, P)
         End Using
 

@@ -153,7 +153,6 @@ Public Class NotebookPage
                         InkDivider = New Divider(Lines(LineIndex).Strokes)
                         Dim Segments As DivisionUnits = InkDivider.Divide().ResultByType(InkDivisionType.Segment)
                         Dim Strokes As Strokes = Nothing
-                        Dim LineCount As Integer = 0
                         For SegmentIndex As Integer = 0 To Segments.Count - 1
                             Dim SegmentBounds As Rectangle = RectToPixel(G, Segments(SegmentIndex).Strokes.GetBoundingBox(BoundingBoxMode.CurveFit))
                             If SegmentBounds.Right > Me.Width Then

@@ -88,7 +88,7 @@ Public Class TIFFParser
         Public Const FieldSize As Integer = 12
 
         'Must be used by us, but is private so user can't create us from outside code
-        Private Sub New(ByVal Reader As IO.BinaryReader, ByVal Offset As Integer, ByVal ID As Int16, ByVal Type As IFDTypes, ByVal Count As Int32, ByVal ValueOffset() As Byte)
+        Private Sub New(ByVal Reader As IO.BinaryReader, ByVal Offset As Integer, ByVal ID As Int16, ByVal Type As IFDTypes, ByVal Count As Int32, ByVal ValueField() As Byte)
             _ID = ID
             _Type = Type
             _Offset = Offset
@@ -98,21 +98,21 @@ Public Class TIFFParser
             ' 4 raw bytes are the value.
             If Not ValueWithinField Then
                 'value is at offset
-                Dim vO As Integer = BitConverter.ToInt32(ValueOffset, 0)
+                Dim ValuePosition As Integer = BitConverter.ToInt32(ValueField, 0)
                 ' Rejects offsets outside the stream and values that run past its end, for example
                 ' offset 90 with 20 bytes in a 100-byte stream.
-                If vO < 0 OrElse vO > Reader.BaseStream.Length OrElse ByteSize > Reader.BaseStream.Length - vO Then
+                If ValuePosition < 0 OrElse ValuePosition > Reader.BaseStream.Length OrElse ByteSize > Reader.BaseStream.Length - ValuePosition Then
                     Throw New Exception("Directory entry value lies outside the TIFF data.")
                 End If
-                _ValueOffset = vO
+                _ValueOffset = ValuePosition
                 ' Leaves the stream after the value, not after the entry.
-                Reader.BaseStream.Seek(vO, IO.SeekOrigin.Begin)
+                Reader.BaseStream.Seek(ValuePosition, IO.SeekOrigin.Begin)
                 ReDim _Value(ByteSize - 1)
                 Reader.BaseStream.Read(_Value, 0, _Value.Length)
             Else
                 'Value
                 _ValueOffset = -1
-                Value = ValueOffset
+                Value = ValueField
             End If
         End Sub
 
@@ -159,8 +159,8 @@ Public Class TIFFParser
             Dim id As Int16 = r.ReadInt16
             Dim type As IFDTypes = r.ReadInt16
             Dim count As Int32 = r.ReadInt32
-            Dim valueO() As Byte = r.ReadBytes(4)
-            Return New DirectoryEntry(r, myOffset, id, type, count, valueO)
+            Dim valueField() As Byte = r.ReadBytes(4)
+            Return New DirectoryEntry(r, myOffset, id, type, count, valueField)
         End Function
 
         Public ReadOnly Property Offset() As Integer
